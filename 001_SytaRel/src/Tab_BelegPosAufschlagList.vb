@@ -1,0 +1,8 @@
+Public Class Tab_BelegPosAufschlagList
+  Inherits Tab_BelegPosAufschlagList_Base
+
+  Public Sub New(ByVal sFilter As String, Optional ByVal sOrderBy As String = "")
+    MyBase.New(sFilter, sOrderBy)
+  End Sub
+
+End Class
