@@ -145,7 +145,7 @@ Public Class Cmd14_GoogleCal
                 Dim strToken As String = mCredential.Token.AccessToken
                 ' For example, ExpiresInSeconds = 3600 gives an end time one hour from now.
                 ' openCalenderService renews once this time has passed.
-                Dim dtTokenEndTime As Date = DateAdd(DateInterval.Second, mCredential.Token.ExpiresInSeconds, Now())
+                Dim dtTokenEndTime As Date = DateAdd(DateInterval.Second, CDbl(mCredential.Token.ExpiresInSeconds), Now())
 
                 If Len(strRefresh_Token) > 0 And Len(strToken) > 0 Then
                     mitarb.GoogleCalReToken = strRefresh_Token

@@ -2,7 +2,7 @@
 ''' Adds no members; each constructor only forwards to Mob_ArtsetTree_Base.
 ''' </summary>
 Public Class Mob_ArtsetTree
-    Inherits SytaRel.Mob_ArtsetTree_Base
+    Inherits Global.SytaRel.Mob_ArtsetTree_Base
 
 
     Public Sub New()

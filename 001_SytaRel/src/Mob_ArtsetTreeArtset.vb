@@ -2,7 +2,7 @@
 ''' Adds no members; each constructor only forwards to Mob_ArtsetTreeArtset_Base.
 ''' </summary>
 Public Class Mob_ArtsetTreeArtset
-    Inherits SytaRel.Mob_ArtsetTreeArtset_Base
+    Inherits Global.SytaRel.Mob_ArtsetTreeArtset_Base
 
 
     Public Sub New()

@@ -103,12 +103,12 @@ Public Class SytaRel
                             End If
 
                             'Löschen alter Dateien in Temp
-                            If c_Date(GetWert("Android_Service_NextDelDay")) <= Date.Today Then
+                            If c_Date(Tab_Stdrdwerte.GetWert("Android_Service_NextDelDay")) <= Date.Today Then
                                 Files_Delete("*.*", cEinst.PathTemp, 7)
-                                SetWert("Android_Service_NextDelDay", Format(Date.Today.AddDays(1), "yyyy-MM-dd"))
+                                Tab_Stdrdwerte.SetWert("Android_Service_NextDelDay", Format(Date.Today.AddDays(1), "yyyy-MM-dd"))
                             End If
-                            SetWert("Android_Service_IPAddress", getIPAddress())
-                            SetWert("Android_Service_Hostname", getHostname)
+                            Tab_Stdrdwerte.SetWert("Android_Service_IPAddress", getIPAddress())
+                            Tab_Stdrdwerte.SetWert("Android_Service_Hostname", getHostname)
 
                             Dim cWsAndroid As New WsAndroid
                             cWsAndroid.WriteMinMsgVersion()
@@ -132,7 +132,7 @@ Public Class SytaRel
 
                             If cEinst.IsActive_Android Then
                                 'Zeitstempel updaten
-                                SetWert("Android_Service_LastSync", Format(Now, "yyyy-MM-dd HH:mm:ss"))
+                                Tab_Stdrdwerte.SetWert("Android_Service_LastSync", Format(Now, "yyyy-MM-dd HH:mm:ss"))
                                 ImportDo()
                             End If
 
@@ -146,7 +146,7 @@ Public Class SytaRel
                         If cEinst.eTermin_AutoSync Then
                             If Now > cEinst.eTermin_NaechsterStart Then
                                 cEinst.eTermin_SyncGestartet = True
-                                eTermin_SyncByToken("last", False)
+                                Cmd19_eTermin.eTermin_SyncByToken("last", False)
                                 ' Counted from the end of the sync, so a slow sync pushes the next
                                 ' start back. For example, a 7200-second interval after a sync
                                 ' ending at 10:05 gives 12:05.
@@ -161,8 +161,8 @@ Public Class SytaRel
                                 Dim iSyncTage As Integer
                                 ' CInt throws on an empty or non-numeric value, and the outer
                                 ' Catch then ends the loop.
-                                iSyncTage = CInt(GetWert("Google_KalenderSyncTage"))
-                                GoogleCal_Sync(iSyncTage, False)
+                                iSyncTage = CInt(Tab_Stdrdwerte.GetWert("Google_KalenderSyncTage"))
+                                Cmd14_GoogleCal.GoogleCal_Sync(iSyncTage, False)
                                 cEinst.GoogleCal_NaechsterStart = Now.AddSeconds(cEinst.GoogleCal_syncIntervall)
                                 cEinst.GoogleCal_SyncGestartet = False
                             End If

@@ -31,7 +31,7 @@ Public Class Tab_AnlagenMesswerte
     Public Function ReadLast(_anlID As Integer) As Boolean
         Dim retval As Boolean = False
         Try
-            retval = MyBase.ReadByFilter("AnID = " & _anlID, "Datum Desc")
+            retval = MyBase.ReadByFilter("AnlID = " & _anlID, "Datum Desc")
             FillArr()
         Catch ex As Exception
             msgError(ex, "")

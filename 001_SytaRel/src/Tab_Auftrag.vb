@@ -8,7 +8,7 @@ Imports MySql.Data.MySqlClient
 Public Class Tab_Auftrag
     Inherits Tab_Auftrag_Base
 
-    Public Sub New(ByVal sBelegart As String)
+    Public Sub New(Optional ByVal sBelegart As String = "")
         MyBase.New(sBelegart)
     End Sub
 

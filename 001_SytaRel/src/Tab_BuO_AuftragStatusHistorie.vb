@@ -39,7 +39,7 @@ Public Class Tab_BuO_AuftragStatusHistorie
     ''' Stamps the entry with Now and leaves Wiedervorlage and AnSAPGesendet unset. Returns False
     ''' when Insert fails or throws.
     ''' </summary>
-    Public Shared Function Add(AuftragNr As Long, StatusAbarbeitung As String, Status As String, Sachbearbeiter As String, StatusBem As String, Stoerungsart As String) As Boolean
+    Public Shared Function Add(AuftragNr As Long, StatusAbarbeitung As String, Status As String, Sachbearbeiter As String, StatusBem As String, Optional Stoerungsart As String = "") As Boolean
         Dim bRet As Boolean = False
         Try
             Dim oH As New Tab_BuO_AuftragStatusHistorie()

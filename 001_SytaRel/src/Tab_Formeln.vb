@@ -9,7 +9,7 @@ Public Class Tab_Formeln
 End Class
 Public Class Tab_FormelnList
     Inherits Tab_FormelnList_Base
-    Public Sub New(sFilter As String, Optional sOrderBy As String = "")
+    Public Sub New(Optional sFilter As String = "", Optional sOrderBy As String = "")
         MyBase.New(sFilter, sOrderBy)
     End Sub
 End Class

@@ -14,7 +14,7 @@ End Class
 Public Class Tab_MaschinenList
     Inherits Tab_MaschinenList_Base
 
-    Sub New(sFilter As String, Optional sOrderBy As String = "")
+    Sub New(Optional sFilter As String = "", Optional sOrderBy As String = "")
         MyBase.New(sFilter, sOrderBy)
     End Sub
 

@@ -90,7 +90,7 @@ Public MustInherit Class Tab_MitarbList_Base
                 If DT_FromSQL_MySQL(Conn, Dt, SQL, "Mitarb") Then
 
                     For Each ro In Dt.Rows
-                        Dim c As New SytaRel.Tab_Mitarb()
+                        Dim c As New Global.SytaRel.Tab_Mitarb()
 
                         c.Nr = c_int(ro("Nr"))
                         c.Grp = c_str(ro("Grp"))
@@ -182,7 +182,7 @@ Public MustInherit Class Tab_MitarbList_Base
                 If DT_FromSQL_Access(Conn, Dt, SQL, "Mitarb") Then
 
                     For Each ro In Dt.Rows
-                        Dim c As New SytaRel.Tab_Mitarb()
+                        Dim c As New Global.SytaRel.Tab_Mitarb()
 
                         c.Nr = c_int(ro("Nr"))
                         c.Grp = c_str(ro("Grp"))

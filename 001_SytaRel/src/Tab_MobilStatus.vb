@@ -19,7 +19,7 @@ Public Class Tab_MobilStatus
     ''' Records one transfer status row. Exceptions go to msgError instead of the caller, so the
     ''' caller cannot tell whether the insert succeeded.
     ''' </summary>
-    Public Shared Sub Add(Belegart As String, KeyID As Long, KeyStr As String, MitarbNr As Long, kzGesendet As Boolean, KzFehler As Boolean, Fehler As String)
+    Public Shared Sub Add(Belegart As String, KeyID As Long, KeyStr As String, MitarbNr As Long, Optional kzGesendet As Boolean = False, Optional KzFehler As Boolean = False, Optional Fehler As String = "")
         Try
             Dim Obj As New Tab_MobilStatus
 

@@ -14,7 +14,7 @@ Public Class Tab_MobilStatusBelege
         MyBase.New(_GUID)
     End Sub
 
-    Shared Function Add(Belegart As String, BelegNr As Long, MitarbeiterNr As Long, Status As String, ProjektID As Long, Bemerkungen As String) As Boolean
+    Shared Function Add(Belegart As String, BelegNr As Long, MitarbeiterNr As Long, Status As String, ProjektID As Long, Optional Bemerkungen As String = "") As Boolean
         Add = False
         Try
             Bemerkungen = Replace(Bemerkungen, Chr(10), Chr(13) + Chr(10))

@@ -1,5 +1,5 @@
 Public Class Tab_eTermin_Mitarb
-    Inherits SytaRel.Tab_eTermin_Mitarb_Base
+    Inherits Global.SytaRel.Tab_eTermin_Mitarb_Base
 
     Public Sub New()
         MyBase.new()

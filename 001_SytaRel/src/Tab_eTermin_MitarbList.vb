@@ -1,5 +1,5 @@
 Public Class Tab_eTermin_MitarbList
-    Inherits SytaRel.Tab_eTermin_MitarbList_Base
+    Inherits Global.SytaRel.Tab_eTermin_MitarbList_Base
     ''' <summary>
     ''' Both arguments go unchanged to the base constructor. An omitted order is passed as an empty
     ''' string.

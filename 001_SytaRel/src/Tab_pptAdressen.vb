@@ -11,7 +11,7 @@ Partial Public Class Tab_pptAdressen
     Public Shared Function GetDBVersion() As String
         Dim sReturn As String = ""
         Try
-            Dim Tab_pptAdressen_DBVersion As New SytaRel.Tab_pptAdressen("DBVersion")
+            Dim Tab_pptAdressen_DBVersion As New Global.SytaRel.Tab_pptAdressen("DBVersion")
             sReturn = Tab_pptAdressen_DBVersion.Value
         Catch ex As Exception
             Call msgError(ex, "")

@@ -43,7 +43,7 @@ Module modAf
     ''' Rounds half away from zero by working on the absolute value: runden(2.5, 0) gives 3 and
     ''' runden(-2.5, 0) gives -3, unlike Math.Round, which by default rounds to even.
     ''' </summary>
-    Function runden(value As Double, decimals As Integer) As Double
+    Function runden(value As Double, Optional decimals As Integer = 2) As Double
         Dim dRet As Double = 0
         Try
             Dim tmpStr As Integer = Math.Sign(value)
@@ -1452,7 +1452,7 @@ L1:
     ''' recomputed one. Example: EK 3, VK 4 and old rate 33.33 give r_VK = 4.00, so 33.33 stays
     ''' instead of 33.3333.
     ''' </summary>
-    Public Function r_Zuschlsatz(dEK As Double, dVK As Double, dOldAufschlag As Double) As Double
+    Public Function r_Zuschlsatz(dEK As Double, dVK As Double, Optional dOldAufschlag As Double = 0) As Double
         Dim dRet As Double = 0
         Try
             Dim dNewAufschlag As Double

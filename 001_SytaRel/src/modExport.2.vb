@@ -35,6 +35,7 @@ Partial Module modExport
                     cEinst.logTabelle = item.Belegart
                     cEinst.logKey = item.BelegNr
                     cEinst.logMitarbNr = item.MitarbNr
+                    MobilSpool_Item = item : MobilSpool_ID = item.ID
                     ' Option Compare Text makes these Case matches case-insensitive.
                     Select Case item.Belegart
                         Case "Auftrag", "WaBericht"

@@ -516,7 +516,7 @@ Partial Module modExport
                 ' FillArr must run before Messw(val) is read; indices run from 1 to the mobile
                 ' object's MesswCount.
                 AnlageMesswerte.FillArr()
-                For val = 1 To mobMesswerte.MesswCount
+                For val As Integer = 1 To mobMesswerte.MesswCount
                     mobMesswerte.Messw(val) = AnlageMesswerte.Messw(val)
                 Next
                 Dim jt_Messwert As JToken = mobMesswerte.GetJObj

@@ -126,7 +126,7 @@ Partial Module modExport
                     .MitarbText = Mitarb_getMitarbText(lTE.MitarbeiterNr),
                     .Kostenstelle = lTE.Kostenstelle
                     }
-                Dim jToken = JToken.FromObject(al)
+                Dim jToken = Newtonsoft.Json.Linq.JToken.FromObject(al)
                 jArr.Add(jToken)
             Next
 
@@ -160,7 +160,7 @@ Partial Module modExport
                 .FeldWert = AssemblyVersion()
                 }
 
-            Dim jToken = JToken.FromObject(add)
+            Dim jToken = Newtonsoft.Json.Linq.JToken.FromObject(add)
             jArr.Add(jToken)
 
             jObj.Add("AuftragAddData", jArr)

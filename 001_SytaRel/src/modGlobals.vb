@@ -24,8 +24,8 @@ Partial Module modGlobals
 
     Public gdsEinfVar As DataSet
     Public gdsEinfVar_Bond As DataSet
-    Public cEinst As clsEinstellungen
-    Public cSQLite As clsSQLite
+    Public cEinst As New clsEinstellungen
+    Public cSQLite As New clsSQLite
     Public cWSLog As New clsWsLog
 
     Public currentLanguage As String 'en-US
@@ -36,5 +36,10 @@ Partial Module modGlobals
     Const C_DEFAULT_USER = "ANDROID"
     Public gUser As String = C_DEFAULT_USER
     Public gHostname As String
+
+    ' One DB object per DB group of the ERP, created by modDB.DB_Check_Init; cIniFile is the ERP's hw2000.ini.
+    Public cIniFile As IniFile
+    Public dbAdressen, dbProjekt, dbMaterial, dbAuftrag, dbWartung, dbBlgEinst, dbDaten, dbArbeit, dbBriefe, dbSet As DB
+    Public dbRechnung, dbLiefers, dbGutschr, dbBestell, dbAngebot As DB
 
 End Module

@@ -18,9 +18,9 @@ Module modStammdaten
     Dim AlleMitarbeiter As Boolean
     Dim Tabelle As String
     Dim ExportFilter As String
-    Sub ExportStammdaten(_Server As String, _User As String, _PW As String, _Port As String, _MySQL_DB As String,
+    Function ExportStammdaten(_Server As String, _User As String, _PW As String, _Port As String, _MySQL_DB As String,
                        _Delete As Boolean, _Tabelle As String, _ExportFilter As String, _Mitarbeiter As String,
-                       _AlleMitarbeiter As Boolean)
+                       _AlleMitarbeiter As Boolean) As Boolean
         Server = _Server
         User = _User
         PW = _PW
@@ -32,10 +32,12 @@ Module modStammdaten
         Mitarbeiter = _Mitarbeiter
 
         AlleMitarbeiter = _AlleMitarbeiter
+        Firma = cEinst.Ws_Firma_User
+        FirmaPW = cEinst.Ws_Firma_PW
 
         ' Übertrage Stammdaten
-        Export_Tabelle()
-    End Sub
+        Return Export_Tabelle()
+    End Function
 
     Public Function Export_Tabelle() As Boolean
 

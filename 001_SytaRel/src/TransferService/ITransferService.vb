@@ -21,7 +21,7 @@ Namespace TransferService
         ''' embed the tempuri.org default namespace, so the server must keep using it.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DownloadFile", ReplyAction:="http://tempuri.org/ITransferService/DownloadFileResponse")>  _
-        Function DownloadFile(ByVal request As SytaRel.TransferService.DownloadRequest) As SytaRel.TransferService.RemoteFileInfo
+        Function DownloadFile(ByVal request As Global.SytaRel.TransferService.DownloadRequest) As Global.SytaRel.TransferService.RemoteFileInfo
         
         ''' <summary>
         ''' This Async twin carries the same Action and ReplyAction as DownloadFile, so both map to
@@ -29,7 +29,7 @@ Namespace TransferService
         ''' for every Async pair below.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DownloadFile", ReplyAction:="http://tempuri.org/ITransferService/DownloadFileResponse")>  _
-        Function DownloadFileAsync(ByVal request As SytaRel.TransferService.DownloadRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.RemoteFileInfo)
+        Function DownloadFileAsync(ByVal request As Global.SytaRel.TransferService.DownloadRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.RemoteFileInfo)
         
         ''' <summary>
         ''' Takes a bare file name instead of a request message and returns a raw Stream. The caller
@@ -49,142 +49,142 @@ Namespace TransferService
         ''' affects both directions.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/UploadFile", ReplyAction:="http://tempuri.org/ITransferService/UploadFileResponse")>  _
-        Function UploadFile(ByVal request As SytaRel.TransferService.RemoteFileInfo) As SytaRel.TransferService.UploadFileResponse
+        Function UploadFile(ByVal request As Global.SytaRel.TransferService.RemoteFileInfo) As Global.SytaRel.TransferService.UploadFileResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/UploadFile", ReplyAction:="http://tempuri.org/ITransferService/UploadFileResponse")>  _
-        Function UploadFileAsync(ByVal request As SytaRel.TransferService.RemoteFileInfo) As System.Threading.Tasks.Task(Of SytaRel.TransferService.UploadFileResponse)
+        Function UploadFileAsync(ByVal request As Global.SytaRel.TransferService.RemoteFileInfo) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.UploadFileResponse)
         
         ''' <summary>
         ''' AuftragRequest is shared by six operations here, and four of them answer with
         ''' AuftragResponse. Only the Action string decides which one the server runs.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/AuftragFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/AuftragFromFirmaToServerResponse")>  _
-        Function AuftragFromFirmaToServer(ByVal request As SytaRel.TransferService.AuftragRequest) As SytaRel.TransferService.AuftragResponse
+        Function AuftragFromFirmaToServer(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As Global.SytaRel.TransferService.AuftragResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/AuftragFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/AuftragFromFirmaToServerResponse")>  _
-        Function AuftragFromFirmaToServerAsync(ByVal request As SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.AuftragResponse)
+        Function AuftragFromFirmaToServerAsync(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.AuftragResponse)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/AuftragFromServerToFirma", ReplyAction:="http://tempuri.org/ITransferService/AuftragFromServerToFirmaResponse")>  _
-        Function AuftragFromServerToFirma(ByVal request As SytaRel.TransferService.AuftragRequest) As SytaRel.TransferService.AuftragResponse
+        Function AuftragFromServerToFirma(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As Global.SytaRel.TransferService.AuftragResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/AuftragFromServerToFirma", ReplyAction:="http://tempuri.org/ITransferService/AuftragFromServerToFirmaResponse")>  _
-        Function AuftragFromServerToFirmaAsync(ByVal request As SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.AuftragResponse)
+        Function AuftragFromServerToFirmaAsync(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.AuftragResponse)
         
         ''' <summary>
         ''' Takes the same request type as the Auftrag transfer calls, but answers with the list
         ''' type Firma_AuftragsListeResponse.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetAuftraegeFirma", ReplyAction:="http://tempuri.org/ITransferService/GetAuftraegeFirmaResponse")>  _
-        Function GetAuftraegeFirma(ByVal request As SytaRel.TransferService.AuftragRequest) As SytaRel.TransferService.Firma_AuftragsListeResponse
+        Function GetAuftraegeFirma(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As Global.SytaRel.TransferService.Firma_AuftragsListeResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetAuftraegeFirma", ReplyAction:="http://tempuri.org/ITransferService/GetAuftraegeFirmaResponse")>  _
-        Function GetAuftraegeFirmaAsync(ByVal request As SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.Firma_AuftragsListeResponse)
+        Function GetAuftraegeFirmaAsync(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.Firma_AuftragsListeResponse)
         
         ''' <summary>
         ''' Takes the same AuftragRequest as the transfer calls, and the server tells them apart by
         ''' Action alone.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetFirmaAuftragAbgeholtOK", ReplyAction:="http://tempuri.org/ITransferService/SetFirmaAuftragAbgeholtOKResponse")>  _
-        Function SetFirmaAuftragAbgeholtOK(ByVal request As SytaRel.TransferService.AuftragRequest) As SytaRel.TransferService.AuftragResponse
+        Function SetFirmaAuftragAbgeholtOK(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As Global.SytaRel.TransferService.AuftragResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetFirmaAuftragAbgeholtOK", ReplyAction:="http://tempuri.org/ITransferService/SetFirmaAuftragAbgeholtOKResponse")>  _
-        Function SetFirmaAuftragAbgeholtOKAsync(ByVal request As SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.AuftragResponse)
+        Function SetFirmaAuftragAbgeholtOKAsync(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.AuftragResponse)
         
         ''' <summary>
         ''' The Dokument operations mirror the Auftrag ones, with DokumentRequest in and
         ''' DokumentResponse out. Only the Action string tells them apart.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DokumentFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/DokumentFromFirmaToServerResponse")>  _
-        Function DokumentFromFirmaToServer(ByVal request As SytaRel.TransferService.DokumentRequest) As SytaRel.TransferService.DokumentResponse
+        Function DokumentFromFirmaToServer(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As Global.SytaRel.TransferService.DokumentResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DokumentFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/DokumentFromFirmaToServerResponse")>  _
-        Function DokumentFromFirmaToServerAsync(ByVal request As SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.DokumentResponse)
+        Function DokumentFromFirmaToServerAsync(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.DokumentResponse)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DokumentFromServerToFirma", ReplyAction:="http://tempuri.org/ITransferService/DokumentFromServerToFirmaResponse")>  _
-        Function DokumentFromServerToFirma(ByVal request As SytaRel.TransferService.DokumentRequest) As SytaRel.TransferService.DokumentResponse
+        Function DokumentFromServerToFirma(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As Global.SytaRel.TransferService.DokumentResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DokumentFromServerToFirma", ReplyAction:="http://tempuri.org/ITransferService/DokumentFromServerToFirmaResponse")>  _
-        Function DokumentFromServerToFirmaAsync(ByVal request As SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.DokumentResponse)
+        Function DokumentFromServerToFirmaAsync(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.DokumentResponse)
         
         ''' <summary>
         ''' Answers with Firma_DokumenteListeResponse rather than DokumentResponse, unlike the other
         ''' Dokument calls.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetDokumenteFirma", ReplyAction:="http://tempuri.org/ITransferService/GetDokumenteFirmaResponse")>  _
-        Function GetDokumenteFirma(ByVal request As SytaRel.TransferService.DokumentRequest) As SytaRel.TransferService.Firma_DokumenteListeResponse
+        Function GetDokumenteFirma(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As Global.SytaRel.TransferService.Firma_DokumenteListeResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetDokumenteFirma", ReplyAction:="http://tempuri.org/ITransferService/GetDokumenteFirmaResponse")>  _
-        Function GetDokumenteFirmaAsync(ByVal request As SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.Firma_DokumenteListeResponse)
+        Function GetDokumenteFirmaAsync(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.Firma_DokumenteListeResponse)
         
         ''' <summary>
         ''' Takes the same DokumentRequest as the other Dokument calls, and the server tells them
         ''' apart by Action alone.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetFirmaDokumentAbgeholtOK", ReplyAction:="http://tempuri.org/ITransferService/SetFirmaDokumentAbgeholtOKResponse")>  _
-        Function SetFirmaDokumentAbgeholtOK(ByVal request As SytaRel.TransferService.DokumentRequest) As SytaRel.TransferService.DokumentResponse
+        Function SetFirmaDokumentAbgeholtOK(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As Global.SytaRel.TransferService.DokumentResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetFirmaDokumentAbgeholtOK", ReplyAction:="http://tempuri.org/ITransferService/SetFirmaDokumentAbgeholtOKResponse")>  _
-        Function SetFirmaDokumentAbgeholtOKAsync(ByVal request As SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.DokumentResponse)
+        Function SetFirmaDokumentAbgeholtOKAsync(ByVal request As Global.SytaRel.TransferService.DokumentRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.DokumentResponse)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/StammFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/StammFromFirmaToServerResponse")>  _
-        Function StammFromFirmaToServer(ByVal request As SytaRel.TransferService.StammRequest) As SytaRel.TransferService.StammResponse
+        Function StammFromFirmaToServer(ByVal request As Global.SytaRel.TransferService.StammRequest) As Global.SytaRel.TransferService.StammResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/StammFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/StammFromFirmaToServerResponse")>  _
-        Function StammFromFirmaToServerAsync(ByVal request As SytaRel.TransferService.StammRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.StammResponse)
+        Function StammFromFirmaToServerAsync(ByVal request As Global.SytaRel.TransferService.StammRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.StammResponse)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/StatusFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/StatusFromFirmaToServerResponse")>  _
-        Function StatusFromFirmaToServer(ByVal request As SytaRel.TransferService.StatusRequest) As SytaRel.TransferService.StatusResponse
+        Function StatusFromFirmaToServer(ByVal request As Global.SytaRel.TransferService.StatusRequest) As Global.SytaRel.TransferService.StatusResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/StatusFromFirmaToServer", ReplyAction:="http://tempuri.org/ITransferService/StatusFromFirmaToServerResponse")>  _
-        Function StatusFromFirmaToServerAsync(ByVal request As SytaRel.TransferService.StatusRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.StatusResponse)
+        Function StatusFromFirmaToServerAsync(ByVal request As Global.SytaRel.TransferService.StatusRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.StatusResponse)
         
         ''' <summary>
         ''' Uses its own AuftragNrChangeRequest and AuftragNrChangeResponse pair rather than
         ''' AuftragRequest.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetNewAuftragNrFromFirma", ReplyAction:="http://tempuri.org/ITransferService/SetNewAuftragNrFromFirmaResponse")>  _
-        Function SetNewAuftragNrFromFirma(ByVal request As SytaRel.TransferService.AuftragNrChangeRequest) As SytaRel.TransferService.AuftragNrChangeResponse
+        Function SetNewAuftragNrFromFirma(ByVal request As Global.SytaRel.TransferService.AuftragNrChangeRequest) As Global.SytaRel.TransferService.AuftragNrChangeResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetNewAuftragNrFromFirma", ReplyAction:="http://tempuri.org/ITransferService/SetNewAuftragNrFromFirmaResponse")>  _
-        Function SetNewAuftragNrFromFirmaAsync(ByVal request As SytaRel.TransferService.AuftragNrChangeRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.AuftragNrChangeResponse)
+        Function SetNewAuftragNrFromFirmaAsync(ByVal request As Global.SytaRel.TransferService.AuftragNrChangeRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.AuftragNrChangeResponse)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetEinstData", ReplyAction:="http://tempuri.org/ITransferService/SetEinstDataResponse")>  _
-        Function SetEinstData(ByVal request As SytaRel.TransferService.EinstRequest) As SytaRel.TransferService.EinstResponse
+        Function SetEinstData(ByVal request As Global.SytaRel.TransferService.EinstRequest) As Global.SytaRel.TransferService.EinstResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/SetEinstData", ReplyAction:="http://tempuri.org/ITransferService/SetEinstDataResponse")>  _
-        Function SetEinstDataAsync(ByVal request As SytaRel.TransferService.EinstRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.EinstResponse)
+        Function SetEinstDataAsync(ByVal request As Global.SytaRel.TransferService.EinstRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.EinstResponse)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetAnzLiz", ReplyAction:="http://tempuri.org/ITransferService/GetAnzLizResponse")>  _
-        Function GetAnzLiz(ByVal request As SytaRel.TransferService.LizRequest) As SytaRel.TransferService.LizResponse
+        Function GetAnzLiz(ByVal request As Global.SytaRel.TransferService.LizRequest) As Global.SytaRel.TransferService.LizResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetAnzLiz", ReplyAction:="http://tempuri.org/ITransferService/GetAnzLizResponse")>  _
-        Function GetAnzLizAsync(ByVal request As SytaRel.TransferService.LizRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.LizResponse)
+        Function GetAnzLizAsync(ByVal request As Global.SytaRel.TransferService.LizRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.LizResponse)
         
         ''' <summary>
         ''' Shares StammRequest and StammResponse with StammFromFirmaToServer. Only the Action
         ''' separates the two, and a change to either type touches both.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DeleteStammMitarbBueros", ReplyAction:="http://tempuri.org/ITransferService/DeleteStammMitarbBuerosResponse")>  _
-        Function DeleteStammMitarbBueros(ByVal request As SytaRel.TransferService.StammRequest) As SytaRel.TransferService.StammResponse
+        Function DeleteStammMitarbBueros(ByVal request As Global.SytaRel.TransferService.StammRequest) As Global.SytaRel.TransferService.StammResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/DeleteStammMitarbBueros", ReplyAction:="http://tempuri.org/ITransferService/DeleteStammMitarbBuerosResponse")>  _
-        Function DeleteStammMitarbBuerosAsync(ByVal request As SytaRel.TransferService.StammRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.StammResponse)
+        Function DeleteStammMitarbBuerosAsync(ByVal request As Global.SytaRel.TransferService.StammRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.StammResponse)
         
         ''' <summary>
         ''' This is another AuftragRequest operation, separated from the others only by its Action
         ''' string.
         ''' </summary>
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/AuftragStornoFromServerToFirma", ReplyAction:="http://tempuri.org/ITransferService/AuftragStornoFromServerToFirmaResponse")>  _
-        Function AuftragStornoFromServerToFirma(ByVal request As SytaRel.TransferService.AuftragRequest) As SytaRel.TransferService.AuftragResponse
+        Function AuftragStornoFromServerToFirma(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As Global.SytaRel.TransferService.AuftragResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/AuftragStornoFromServerToFirma", ReplyAction:="http://tempuri.org/ITransferService/AuftragStornoFromServerToFirmaResponse")>  _
-        Function AuftragStornoFromServerToFirmaAsync(ByVal request As SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.AuftragResponse)
+        Function AuftragStornoFromServerToFirmaAsync(ByVal request As Global.SytaRel.TransferService.AuftragRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.AuftragResponse)
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetVer", ReplyAction:="http://tempuri.org/ITransferService/GetVerResponse")>  _
-        Function GetVer(ByVal request As SytaRel.TransferService.VerRequest) As SytaRel.TransferService.VerResponse
+        Function GetVer(ByVal request As Global.SytaRel.TransferService.VerRequest) As Global.SytaRel.TransferService.VerResponse
         
         <System.ServiceModel.OperationContractAttribute(Action:="http://tempuri.org/ITransferService/GetVer", ReplyAction:="http://tempuri.org/ITransferService/GetVerResponse")>  _
-        Function GetVerAsync(ByVal request As SytaRel.TransferService.VerRequest) As System.Threading.Tasks.Task(Of SytaRel.TransferService.VerResponse)
+        Function GetVerAsync(ByVal request As Global.SytaRel.TransferService.VerRequest) As System.Threading.Tasks.Task(Of Global.SytaRel.TransferService.VerResponse)
         
     End Interface
     

@@ -1,0 +1,13 @@
+#!/bin/bash
+# Stand-in for the ERP's MySQL server host: starts Debian's MariaDB on 127.0.0.1:3306 unless it
+# answers already. Table names are case-insensitive (lower_case_table_names=1) as on the ERP's
+# Windows server, since the code writes e.g. KalenderTermine and kalendertermine.
+# Run as root (no systemd needed). Log: /tmp/mariadb.err
+mysqladmin ping --silent >/dev/null 2>&1 && exit 0
+D=/var/lib/mysql
+[ -d $D/mysql ] || mariadb-install-db --user=mysql --datadir=$D >>/tmp/mariadb.err 2>&1 || exit 1
+mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld
+setsid mysqld_safe --user=mysql --datadir=$D --bind-address=127.0.0.1 --port=3306 --lower-case-table-names=1 \
+  --skip-syslog --log-error=/tmp/mariadb.err </dev/null >/dev/null 2>&1 &
+for i in $(seq 60); do mysqladmin ping --silent >/dev/null 2>&1 && exit 0; sleep 1; done
+echo "MariaDB did not answer, see /tmp/mariadb.err" >&2; exit 1
