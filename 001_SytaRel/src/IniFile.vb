@@ -5,7 +5,7 @@ Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.ServiceProcess
 
-Public Class IniFile
+Partial Public Class IniFile
 
     ''' <summary>
     ''' Ansi entry points: text goes through the system ANSI code page, so characters outside it
@@ -35,6 +35,7 @@ Public Class IniFile
         If Path = "" Or Not File.Exists(Path) Then
             Return Nothing
         Else
+            If Not OnWindows Then Return ProfileRead(Section, Key, DefaultValue, BufferSize)
             Dim buffer As String = Space(BufferSize)
             Dim length As Integer
             ' Returns the count of characters copied; longer values are cut to BufferSize - 1.
@@ -48,6 +49,7 @@ Public Class IniFile
         If Path = "" Or Not File.Exists(Path) Then
             Return False
         Else
+            If Not OnWindows Then Return ProfileWrite(Section, Key, Value)
             Dim result As Integer = WritePrivateProfileString(Section, Key, Value, Path)
             Return result = 0
         End If
@@ -58,6 +60,7 @@ Public Class IniFile
             Return False
         Else
             ' A Nothing value removes the key.
+            If Not OnWindows Then Return ProfileWrite(Section, Key, Nothing)
             Dim result As Integer = WritePrivateProfileString(Section, Key, Nothing, Path)
             Return result = 0
         End If
@@ -67,6 +70,7 @@ Public Class IniFile
         If Path = "" Or Not File.Exists(Path) Then
             Return False
         Else
+            If Not OnWindows Then Return ProfileWrite(Section, Nothing, Nothing)
             Dim result As Integer = DeletePrivateProfileSection(Section, 0, 0, Path)
             Return result = 0
         End If

@@ -3,7 +3,11 @@
 # answers already. Table names are case-insensitive (lower_case_table_names=1) as on the ERP's
 # Windows server, since the code writes e.g. KalenderTermine and kalendertermine.
 # Run as root (no systemd needed). Log: /tmp/mariadb.err
-mysqladmin ping --silent >/dev/null 2>&1 && exit 0
+if mysqladmin ping --silent >/dev/null 2>&1; then
+  [ "$(mysql -uroot -N -e 'SELECT @@lower_case_table_names')" = 1 ] && exit 0
+  # started by the package without case-insensitive names: restart it as below
+  mysqladmin -uroot shutdown; sleep 2
+fi
 D=/var/lib/mysql
 [ -d $D/mysql ] || mariadb-install-db --user=mysql --datadir=$D >>/tmp/mariadb.err 2>&1 || exit 1
 mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld

@@ -1,0 +1,28 @@
+#!/usr/bin/env bash
+# Builds all three parts, the stand-ins and the tests, lays out the ERP stand-in and runs the
+# tests against it with the stand-in servers on 127.0.0.1. MariaDB must be running
+# (stubs/erp-db/start-mariadb.sh). Ends with the line "N passed, N failed".
+set -euo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all SYTAREL_ERP=${SYTAREL_ERP:-/tmp/sytarel-erp}
+dotnet build SytaRel.slnx -nologo -v q
+bash stubs/erp-db/setup.sh "$SYTAREL_ERP" >/dev/null
+T=$(mktemp -d)
+mono stubs/TransferServer/bin/Debug/TransferServer.exe 8733 "$T/transfer" >"$T/transfer.log" 2>&1 &
+P1=$!
+mkdir -p "$T/etermin" && echo '{"pub-test":"priv-test-123"}' >"$T/etermin/keys.json"
+mono stubs/eTermin/bin/Debug/net48/eTerminServer.exe 8744 "$T/etermin" >"$T/etermin.log" 2>&1 &
+P2=$!
+trap 'kill $P1 $P2 2>/dev/null || true' EXIT
+export SYTAREL_TRANSFER_DATA="$T/transfer" SYTAREL_ETERMIN_DATA="$T/etermin"
+sleep 3
+cd tests/SytaRel.Tests/bin/Debug
+set +e
+mono xunit.console.exe SytaRel.Tests.dll -noappdomain -parallel none 2>&1 | tee "$T/xunit.log"
+rc=${PIPESTATUS[0]}
+set -e
+line=$(grep -E "Total: [0-9]+" "$T/xunit.log" | tail -1)
+total=$(sed -E 's/.*Total: ([0-9]+).*/\1/' <<<"$line"); failed=$(sed -E 's/.*Failed: ([0-9]+).*/\1/' <<<"$line")
+errors=$(sed -E 's/.*Errors: ([0-9]+).*/\1/' <<<"$line")
+echo "$((total - failed)) passed, $((failed + errors)) failed"
+exit $rc
