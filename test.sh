@@ -6,6 +6,8 @@ set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all SYTAREL_ERP=${SYTAREL_ERP:-/tmp/sytarel-erp}
 dotnet build SytaRel.slnx -nologo -v q
+# a fresh ERP database for every run
+for d in $(mysql -uroot -N -e "SHOW DATABASES LIKE 'hw\\_%'"); do mysql -uroot -e "DROP DATABASE \`$d\`"; done
 bash stubs/erp-db/setup.sh "$SYTAREL_ERP" >/dev/null
 T=$(mktemp -d)
 mono stubs/TransferServer/bin/Debug/TransferServer.exe 8733 "$T/transfer" >"$T/transfer.log" 2>&1 &
