@@ -244,7 +244,7 @@ Module Program
         End If
         Dim url = "http://127.0.0.1:" & If(a.Length > 0, a(0), "8733") & "/TransferService.svc"
         Dim data = Path.GetFullPath(If(a.Length > 1, a(1), "transferdata"))
-        Dim b As New BasicHttpBinding With {.MaxReceivedMessageSize = Integer.MaxValue, .MaxBufferSize = Integer.MaxValue}
+        Dim b As New BasicHttpBinding With {.MaxReceivedMessageSize = Integer.MaxValue, .MaxBufferSize = Integer.MaxValue, .HostNameComparisonMode = HostNameComparisonMode.Exact}
         b.ReaderQuotas.MaxStringContentLength = Integer.MaxValue : b.ReaderQuotas.MaxArrayLength = Integer.MaxValue
         Dim h As New ServiceHost(New TransferServer(data))
         h.AddServiceEndpoint(GetType(ITransferService), b, url)
