@@ -118,7 +118,7 @@ Public Class SytaRel_Monitor
             ' New controllers are fetched on each tick, so Status is current. If no service has
             ' this name, the menu keeps its last text and image, which start as "Status" with the
             ' red LED.
-            For Each controller As System.ServiceProcess.ServiceController In System.ServiceProcess.ServiceController.GetServices()
+            For Each controller In SvcManager.GetServices()
 
                 If controller.ServiceName = "SytaRel" Then
 
@@ -300,7 +300,7 @@ Public Class SytaRel_Monitor
                     jj = 0
                     While jj < j
                         i = i + 1 : jj = jj + 1
-                        Mid$(s, i, 1) = Chr$(Asc(Mid$(s, i, 1)) Xor Asc(Mid$(sKey, jj, 1)))
+                        Mid$(s, i, 1) = Chr(Asc(Mid$(s, i, 1)) Xor Asc(Mid$(sKey, jj, 1)))
                         ' The loop stops partway through the key when the text ends, so text
                         ' shorter than the key uses only the key's first characters.
                         If i = ii Then Exit While
