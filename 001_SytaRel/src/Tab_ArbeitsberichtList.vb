@@ -2,17 +2,10 @@
 ''' The working-time rows that match a filter.
 ''' </summary>
 Public Class Tab_ArbeitsberichtList
-
-    Public Property Items As New List(Of Tab_Arbeitsbericht)
+    Inherits Tab_KeyList(Of Tab_Arbeitsbericht)
 
     Public Sub New(sFilter As String, Optional sOrderBy As String = "")
-        Try
-            For Each k As Object In Tab_ListKeys(DB_Check_Init("ARBEIT"), "Arbeitsbericht", "GUID", sFilter, sOrderBy)
-                Items.Add(New Tab_Arbeitsbericht(c_str(k)))
-            Next
-        Catch ex As Exception
-            msgError(ex, "")
-        End Try
+        Fill(DB_Check_Init("ARBEIT"), "Arbeitsbericht", "GUID", sFilter, sOrderBy, Function(k) New Tab_Arbeitsbericht(c_str(k)))
     End Sub
 
 End Class

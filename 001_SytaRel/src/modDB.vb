@@ -105,21 +105,6 @@ Module modDB
     End Function
 
     ''' <summary>
-    ''' The key column of every row that matches the filter, in order: the lists load each item
-    ''' through its own class.
-    ''' </summary>
-    Public Function Tab_ListKeys(oDB As DB, sTableName As String, sKey As String, sFilter As String, sOrderBy As String) As List(Of Object)
-        Dim keys As New List(Of Object)
-        Dim dt As DataTable = oDB.FillDataTable(sTableName, "SELECT " & sKey & " FROM " & sTableName, sFilter, sOrderBy)
-        If dt IsNot Nothing Then
-            For Each row As DataRow In dt.Rows
-                keys.Add(row(0))
-            Next
-        End If
-        Return keys
-    End Function
-
-    ''' <summary>
     ''' Runs one statement on the MySQL or Access connection of a DB group.
     ''' </summary>
     Public Function DB_Execute(oDB As DB, sql As String) As Integer
