@@ -125,7 +125,7 @@ Public Class Cmd19_eTermin
             ' "last" means: continue from the token that the previous GET saved in the settings
             ' table.
             If Synctoken = "last" Then
-                Synctoken = c_lng(Tab_Stdrdwerte.GetWert("eTermin_LastSyncToken"))
+                Synctoken = c_lng(Tab_Stdrdwerte.GetWert("eTermin_LastSynctoken"))
                 ' String comparison: a stored value that sorts before "1", such as "0", restarts
                 ' the sync at token 1.
                 If Synctoken < "1" Then Synctoken = "1"
@@ -274,6 +274,8 @@ Public Class Cmd19_eTermin
                 "&additional1=" & post.additional1 & "&additional2=" & post.additional2 & "&email=" & post.email
 
             resp = RestApi_Post(Action, Param, "")
+            ' A refused or failed POST leaves the row unmarked, so the next run sends it again.
+            If c_len(resp.ErrorMsg) Then erg.ErrorMsg = resp.ErrorMsg : Return erg
             Dim appresp As Appointment_Post_Resp = Appointment_Post_Resp.FromJson(resp.sContent)
 
             ' KalID is set to the calendar row's own ID, which links the sync record to the
@@ -912,6 +914,7 @@ Public Class Cmd19_eTermin
             End Using
 
         Catch ex As Exception
+            msgError(ex, sAction & sPar)
             erg.ErrorMsg = ex.Message
         End Try
 
@@ -955,6 +958,7 @@ Public Class Cmd19_eTermin
             End Using
 
         Catch ex As Exception
+            msgError(ex, sAction & sPar)
             erg.ErrorMsg = ex.Message
         End Try
 
@@ -996,6 +1000,7 @@ Public Class Cmd19_eTermin
             End Using
 
         Catch ex As Exception
+            msgError(ex, sAction & sPar)
             erg.ErrorMsg = ex.Message
         End Try
 
@@ -1038,6 +1043,7 @@ Public Class Cmd19_eTermin
             End Using
 
         Catch ex As Exception
+            msgError(ex, sAction & sPar)
             erg.ErrorMsg = ex.Message
         End Try
 
@@ -1067,8 +1073,7 @@ Public Class Cmd19_eTermin
 
     ''' <summary>
     ''' HttpClient does not throw on an error status, so an error body lands in sContent like a
-    ''' normal response. Unlike the synchronous functions, failures here are also logged through
-    ''' msgError.
+    ''' normal response. Failures are logged through msgError.
     ''' </summary>
     Public Async Function zRestApi_GetAsync(sAction As String, sPar As String) As Task(Of apiResult)
         Dim erg As New apiResult
