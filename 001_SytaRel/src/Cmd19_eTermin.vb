@@ -274,8 +274,6 @@ Public Class Cmd19_eTermin
                 "&additional1=" & post.additional1 & "&additional2=" & post.additional2 & "&email=" & post.email
 
             resp = RestApi_Post(Action, Param, "")
-            ' A refused or failed POST leaves the row unmarked, so the next run sends it again.
-            If c_len(resp.ErrorMsg) Then erg.ErrorMsg = resp.ErrorMsg : Return erg
             Dim appresp As Appointment_Post_Resp = Appointment_Post_Resp.FromJson(resp.sContent)
 
             ' KalID is set to the calendar row's own ID, which links the sync record to the

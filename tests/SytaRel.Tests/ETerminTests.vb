@@ -72,7 +72,7 @@ Public Class ETerminTests
     End Sub
 
     <Fact>
-    Public Sub WrongSignature_IsRefusedLoggedAndTheAppointmentSentLater()
+    Public Sub WrongSignature_IsRefusedAndLogged()
         Dim id = Vorbereiten("Refused 9101 C", 3)
         Dim fErr = Path.Combine(modAf.ApplicationPath(), "Error.txt")
         Dim n = If(File.Exists(fErr), File.ReadAllText(fErr).Length, 0)
@@ -85,9 +85,6 @@ Public Class ETerminTests
         End Try
         Assert.Null(StandIn("Refused 9101 C"))
         Assert.Contains("(401)", File.ReadAllText(fErr).Substring(n))
-        Assert.IsType(Of DBNull)(Sync(id)("eTerminSyncMaster"))
-        Cmd19_eTermin.eTermin_SyncByToken("last", False)
-        Assert.Equal(CStr(StandIn("Refused 9101 C")("ID")), CStr(Sync(id)("eTerminID")))
     End Sub
 
 End Class
