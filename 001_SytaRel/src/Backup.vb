@@ -143,6 +143,10 @@ Public Class Backup
               If File_isExist(mDumpFiles(i)) = False Then
                 bBack = False
                 sMsg = " Datei existiert bereits und kann nicht gelöscht werden!"
+              ElseIf FileLen(mDumpFiles(i)) = 0 Then
+                ' A dump program that did not start leaves the empty file of the redirection.
+                bBack = False
+                sMsg = " Datei ist leer: " & mDumpFiles(i)
               Else
                 Dim dt = File_LastWriteTime(mDumpFiles(i))
                 ' A dump counts as fresh only if written within the last three hours.
@@ -179,7 +183,8 @@ Public Class Backup
     Try
       Dim sCMDPath As String = c_path(cEinst.PathTemp, "") & "MySQL_Backup.cmd"
 
-      Dim sFileDumpExe As String = mDumpExePath & "mysqldump.exe"
+      Dim bWin As Boolean = Environment.OSVersion.Platform = PlatformID.Win32NT
+      Dim sFileDumpExe As String = mDumpExePath & "mysqldump" & If(bWin, ".exe", "")
       Dim sPath As String = Get_NextInstanzPath()
       Dim sTmpCnf As String = c_path(cEinst.PathTemp, "") & "MySQL_tmp.cnf"
       ' The password goes into a defaults file so it never appears on the mysqldump command line;
@@ -205,11 +210,14 @@ Public Class Backup
 
       sCmdText = sCmdText & vbNewLine & "echo." & vbNewLine & "echo Datensicherung abgeschlossen, das Fenster kann jetzt geschlossen werden!" & vbNewLine & "echo." & vbNewLine
       sCMDPath = c_path(cEinst.PathTemp, "") & "MySQLBackup.cmd"
+      ' Off Windows sh runs the script, with "/" for "\" as MONO_IOMAP reads the paths and plain
+      ' line ends; the cmd-only lines (@echo, del, echo.) fail there without harm.
+      If Not bWin Then sCmdText = sCmdText.Replace("\", "/").Replace(vbCr, "")
       File_Write(sCMDPath, sCmdText, System.Text.Encoding.ASCII)
 
       ' StartLast marks when the dump began, not when it ended.
       mPpt.SetWert("MySQLBackup_StartLast", Date.Now.ToString("yyyy-MM-dd HH:mm"), "MySQLBackup")
-      ShellAndWait(sCMDPath, "")
+      If bWin Then ShellAndWait(sCMDPath, "") Else ShellAndWait("sh", """" & sCMDPath.Replace("\", "/") & """")
       System.Threading.Thread.Sleep(3000)
       b = File_Delete(sTmpCnf)
 
@@ -258,9 +266,9 @@ Public Class Backup
       Dim iCount = 0
       Dim bCheck As Boolean
       Dim dBase As Date = Date.Today
-      ' Day keys come from the current culture's short day names; they match the Mo…So keys only
-      ' where those are the abbreviations.
-      sTag = dBase.ToString("ddd")
+      ' Day keys are the German short day names of the Mo…So settings, whatever the culture.
+      Dim de As New Globalization.CultureInfo("de-DE")
+      sTag = dBase.ToString("ddd", de)
       Dim dTemp As Date
       Dim sNext = ""
 
@@ -282,7 +290,7 @@ Public Class Backup
 
         iCount += 1
         dBase = dBase.AddDays(1)
-        sTag = dBase.ToString("ddd")
+        sTag = dBase.ToString("ddd", de)
       End While
 
       mPpt.SetWert("MySQLBackup_StartNext", sNext, "MySQLBackup")

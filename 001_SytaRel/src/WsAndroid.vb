@@ -472,9 +472,10 @@ Public Class WsAndroid
 
     Public Sub WriteMinMsgVersion()
         Try
-            ' Handwerk runs first, then WinDienst. Each one catches its own errors, so a failure
-            ' in the first does not stop the second.
+            ' Handwerk runs first, then AndroidApp, then WinDienst. Each one catches its own
+            ' errors, so a failure in one does not stop the next.
             WriteMinMsgVersionHandwerk()
+            WriteMinMsgVersionAndroidApp()
             WriteMinMsgVersionWinDienst()
 
         Catch ex As Exception
