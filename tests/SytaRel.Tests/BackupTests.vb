@@ -47,18 +47,20 @@ Public Class BackupTests
     <Fact>
     Public Sub RunCheck_DumpsIntoNextInstanceFolder()
         Dim sVorher = Tab_Stdrdwerte.GetWert("LastMySQLBackup")
-        Dim sDump = Path.Combine(Sichern("/usr/bin/"), "1", "mysqldump_127.0.0.1_3306_hw_daten.sql")
+        Dim sZiel = Sichern("/usr/bin/")
+        Dim sDump = Path.Combine(sZiel, "1", "mysqldump_127.0.0.1_3306_hw_daten.sql")
         Assert.Contains("create table `dienstppt`", File.ReadAllText(sDump).ToLower())
         Assert.Equal("OK", Ppt.GetWert("MySQLBackup_StartLastMsg"))
         Assert.Equal("1", Ppt.GetWert("MySQLBackup_InstanzLast"))
         Assert.Equal(Format(Date.Today.AddDays(1), "yyyy-MM-dd") & " 02:00", Ppt.GetWert("MySQLBackup_StartNext"))
         Assert.True(Date.Now.Subtract(CDate(Ppt.GetWert("MySQLBackup_StartLast"))).TotalMinutes < 2)
         Assert.NotEqual(sVorher, Tab_Stdrdwerte.GetWert("LastMySQLBackup"))
+        Directory.Delete(sZiel, True)
     End Sub
 
     <Fact>
     Public Sub RunCheck_MissingDumpProgramIsAnError()
-        Sichern("/nonexistent/")
+        Directory.Delete(Sichern("/nonexistent/"), True)
         Assert.StartsWith("Fehler Datei ist leer", Ppt.GetWert("MySQLBackup_StartLastMsg"))
     End Sub
 
