@@ -56,7 +56,7 @@ Public MustInherit Class Tab_KalenderTermineList_Base
             OK = False
             ' Cleared first so a refill replaces the previous rows instead of appending to them.
             Items.Clear()
-            Dim SQL = "SELECT `ID`, `ParentID`, `GUID`, `MitarbeiterNr`, `KzMitarbeiterFix`, `VonDatum`, `VonZeit`, `BisDatum`, `BisZeit`, `Suchbegriff`, `Beschreibung`, `MeldeDatumZeit`, `Belegart`, `BelegNr`, `KzErledigt`, `KzAufgabe`, `MeldeDatum`, `MeldeZeit`, `AdressNr`, `Adressart`, `AdressMatchcode`, `Balkenfarbe`, `LastUpdated`, `GoogleUID`, `GoogleSyncTime`, `GoogleSyncMaster`, `GoogleEditUrl`, `KzOutlookNotSync` " &
+            Dim SQL = "SELECT `ID`, `ParentID`, `GUID`, `MitarbeiterNr`, `KzMitarbeiterFix`, `VonDatum`, `VonZeit`, `BisDatum`, `BisZeit`, `Suchbegriff`, `Beschreibung`, `MeldeDatumZeit`, `Belegart`, `BelegNr`, `KzErledigt`, `KzAufgabe`, `MeldeDatum`, `MeldeZeit`, `AdressNr`, `Adressart`, `AdressMatchcode`, `Balkenfarbe`, `LastUpdated`, `GoogleUID`, `GoogleSyncTime`, `GoogleSyncMaster`, `GoogleEditUrl`, `KzOutlookNotSync`, `ProjektID`, `MitarbeiterNrErsteller`, `OLEntryID`, `IsRecurring`, `TransferStatus`, `ParentRecurringGUID`, `LastUpdatedUser` " &
                       " FROM KalenderTermine "
             ' An empty filter reads the whole table.
             If c_len(sFilter) Then SQL &= " WHERE " & sFilter
@@ -92,9 +92,9 @@ Public MustInherit Class Tab_KalenderTermineList_Base
                         curTab.MitarbeiterNr = c_int(row("MitarbeiterNr"))
                         curTab.KzMitarbeiterFix = c_bool(row("KzMitarbeiterFix"))
                         curTab.VonDatum = c_Date(row("VonDatum"))
-                        curTab.VonZeit = c_Time(row("VonZeit")).Value
+                        curTab.VonZeit = col_Time(row, "VonZeit")
                         curTab.BisDatum = c_Date(row("BisDatum"))
-                        curTab.BisZeit = c_Time(row("BisZeit")).Value
+                        curTab.BisZeit = col_Time(row, "BisZeit")
                         curTab.Suchbegriff = c_str(row("Suchbegriff"))
                         curTab.Beschreibung = c_str(row("Beschreibung"))
                         curTab.MeldeDatumZeit = c_Date(row("MeldeDatumZeit"))
@@ -114,6 +114,11 @@ Public MustInherit Class Tab_KalenderTermineList_Base
                         curTab.GoogleSyncMaster = c_str(row("GoogleSyncMaster"))
                         curTab.GoogleEditUrl = c_str(row("GoogleEditUrl"))
                         curTab.KzOutlookNotSync = c_bool(row("KzOutlookNotSync"))
+                        ' Read too, so that Update on an item keeps them (the Google sync updates items).
+                        curTab.ProjektID = c_int(row("ProjektID")) : curTab.MitarbeiterNrErsteller = c_int(row("MitarbeiterNrErsteller"))
+                        curTab.OLEntryID = c_str(row("OLEntryID")) : curTab.IsRecurring = c_bool(row("IsRecurring"))
+                        curTab.TransferStatus = c_int(row("TransferStatus")) : curTab.ParentRecurringGUID = c_str(row("ParentRecurringGUID"))
+                        curTab.LastUpdatedUser = c_str(row("LastUpdatedUser"))
                         Items.Add(curTab)
                     Next
                     ' True only after every row has been converted and added.

@@ -13,7 +13,7 @@ mysql -uroot < "$H/schema.sql"
 R() { printf "('%s','%s')," "$@"; }
 W=$(R Ws_URL http://127.0.0.1:8733/TransferService.svc Ws_Firma_User 1000 Ws_Firma_PW sytarel \
   IsActive_Android -1 IsActive_Backup 0 AndroidEinst_ExpStammSQL -1 \
-  GoogleCal_AutoSync 0 GoogleCal_syncIntervall 1 Google_KalenderSyncTage 30 \
+  GoogleCal_AutoSync 0 GoogleCal_syncIntervall 1 Google_KalenderSyncTage 30 GoogleCal_NextSyncToken 0 \
   eTermin_AutoSync -1 eTermin_SyncIntervall 1 eTermin_BasisUrl http://127.0.0.1:8744/ eTermin_SyncAktiv -1 eTermin_SyncTage 30 \
   MWSt 19 LohnHptGrp 1 LohnGrp 1 LohnartNr 1 StdME Std ZahlZiel 14 KzAutoNum -1 AutoNumStep 10 ErloesGrp 1 \
   BelegHis_Taglohn -1 BelegHis_Projekt -1 BelegHis_Tage 365 AndroidEinst_BuOMaxHisCount 5)
