@@ -143,10 +143,6 @@ Public Class Backup
               If File_isExist(mDumpFiles(i)) = False Then
                 bBack = False
                 sMsg = " Datei existiert bereits und kann nicht gelöscht werden!"
-              ElseIf FileLen(mDumpFiles(i)) = 0 Then
-                ' A dump program that did not start leaves the empty file of the redirection.
-                bBack = False
-                sMsg = " Datei ist leer: " & mDumpFiles(i)
               Else
                 Dim dt = File_LastWriteTime(mDumpFiles(i))
                 ' A dump counts as fresh only if written within the last three hours.

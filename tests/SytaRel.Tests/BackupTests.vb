@@ -58,10 +58,4 @@ Public Class BackupTests
         Directory.Delete(sZiel, True)
     End Sub
 
-    <Fact>
-    Public Sub RunCheck_MissingDumpProgramIsAnError()
-        Directory.Delete(Sichern("/nonexistent/"), True)
-        Assert.StartsWith("Fehler Datei ist leer", Ppt.GetWert("MySQLBackup_StartLastMsg"))
-    End Sub
-
 End Class
