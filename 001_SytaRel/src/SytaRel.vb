@@ -168,13 +168,13 @@ Public Class SytaRel
                             End If
                         End If
 
-                        ' The pause only happens after settings were read successfully.
-                        Thread.Sleep(mInterval)
+                    Else
+                        WriteErrorLog(Nothing, "Beim Auslesen der INI-Datei fehlen wichtige Einträge. Der Windows-Dienst kann keine Aktionen durchführen.")
+                        SQLite_WriteHis("Beim Auslesen der INI-Datei fehlen wichtige Einträge. Der Windows-Dienst kann keine Aktionen durchführen.")
                     End If
 
-                Else
-                    WriteErrorLog(Nothing, "Beim Auslesen der INI-Datei fehlen wichtige Einträge. Der Windows-Dienst kann keine Aktionen durchführen.")
-                    SQLite_WriteHis("Beim Auslesen der INI-Datei fehlen wichtige Einträge. Der Windows-Dienst kann keine Aktionen durchführen.")
+                    ' The pause follows every pass, whether the settings could be read or not.
+                    Thread.Sleep(mInterval)
                 End If
             End While
             stoppedEvent.Set()
