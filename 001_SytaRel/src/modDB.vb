@@ -226,10 +226,11 @@ Module modDB
 
     ''' <summary>
     ''' Adds @sFeld with the date, or NULL for an empty date: Nothing or a null date up to
-    ''' 1900-01-01 (GetNulldate, getDBNullDate).
+    ''' 1900-01-01 (GetNulldate, getDBNullDate). A time of day on the base day 1899-12-30 (c_Time,
+    ''' e.g. Arbeitsbericht.Pause) is kept.
     ''' </summary>
     Public Sub cmdPars_AddDate(cmd As Object, sFeld As String, d As Date)
-        cmd.Parameters.AddWithValue("@" & sFeld, If(d <= New Date(1900, 1, 1), CObj(DBNull.Value), d))
+        cmd.Parameters.AddWithValue("@" & sFeld, If(d <= New Date(1900, 1, 1) AndAlso Not (d.Date = New Date(1899, 12, 30) AndAlso d.TimeOfDay.Ticks > 0), CObj(DBNull.Value), d))
     End Sub
 
     Public Sub CmdPars_AddTime(cmd As Object, sFeld As String, d As Date)

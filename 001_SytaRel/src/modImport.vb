@@ -598,7 +598,7 @@ Module modImport
                     If mob.FillOK Then
 
                         If cEinst.IsBuO_BA Or cEinst.IsBuO_BA Then
-
+                            Call ImpBuO_Auftrag(JsonConvert.DeserializeObject(Of DataSet)(sJson), mob, respMitarbNr, respAuftragNr, ws.TempFile)
                         Else
 
                             ' Types "A", "M" and empty import as Auftrag, and "W" as WaBericht.

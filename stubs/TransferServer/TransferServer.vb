@@ -9,6 +9,7 @@
 '   <data>/<FirmaNr>/fromFirma/dokument/<MitarbNr>/<DateiNr>.json   DokumentRequest
 '   <data>/<FirmaNr>/fromFirma/stamm/<Tabelle>.json  StammRequest; status.json, einst.json, ver_<VerArt>.txt
 '   <data>/files/<name>  DownloadFile, DownloadFile2, UploadFile
+'   <data>/<FirmaNr>/pw.txt  the firm's password, if set: the list calls refuse another with ErrorNr 99
 ' Usage: TransferServer.exe [port=8733] [data=./transferdata]
 '        TransferServer.exe put auftrag|dokument <FirmaNr> <MitarbNr> <Nr> <file> [data]
 Imports System.Runtime.Serialization.Json
@@ -65,7 +66,13 @@ Public Class TransferServer
         Return AuftragFromFirmaToServer(r)
     End Function
 
+    Function Refused(firma As String, pw As String) As String
+        Dim f = Path.Combine(Dir(firma), "pw.txt")
+        Return If(IO.File.Exists(f) AndAlso IO.File.ReadAllText(f).Trim() <> If(pw, ""), "Anmeldung der Firma " & firma & " fehlgeschlagen", Nothing)
+    End Function
+
     Public Function GetAuftraegeFirma(r As AuftragRequest) As Firma_AuftragsListeResponse Implements ITransferService.GetAuftraegeFirma
+        If Refused(r.FirmaNr, r.PW) IsNot Nothing Then Return New Firma_AuftragsListeResponse With {.ErrorNr = 99, .ErrorText = Refused(r.FirmaNr, r.PW)}
         Return New Firma_AuftragsListeResponse With {.List = Pending(r.FirmaNr, "auftrag").Select(Function(f) New AuftragList With {.Nr = Path.GetFileNameWithoutExtension(f), .MitarbNr = Path.GetFileName(Path.GetDirectoryName(f))}).ToArray()}
     End Function
 
@@ -87,6 +94,7 @@ Public Class TransferServer
     End Function
 
     Public Function GetDokumenteFirma(r As DokumentRequest) As Firma_DokumenteListeResponse Implements ITransferService.GetDokumenteFirma
+        If Refused(r.FirmaNr, r.PW) IsNot Nothing Then Return New Firma_DokumenteListeResponse With {.ErrorNr = 99, .ErrorText = Refused(r.FirmaNr, r.PW)}
         Return New Firma_DokumenteListeResponse With {.List = Pending(r.FirmaNr, "dokument").Select(Function(f) New DokumentList With {.DateiNr = Path.GetFileNameWithoutExtension(f), .MitarbNr = Path.GetFileName(Path.GetDirectoryName(f))}).ToArray()}
     End Function
 
