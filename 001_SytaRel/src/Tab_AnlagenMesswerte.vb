@@ -12,7 +12,7 @@ Public Class Tab_AnlagenMesswerte
         FillArr()
     End Sub
 
-    Public Function Read(_AnlID As Integer) As Boolean
+    Public Function Read(_AnlID As String) As Boolean
         Dim Fnc As String
 
         Fnc = "Function Tab_AnlagenMesswerte.Read " & _AnlID

@@ -1824,7 +1824,7 @@ Module modImport
 
                 Dim ktl As New Tab_KalenderTermine
                 Dim sWhere As String = "Belegart = '" & auftrag.Belegart & "' and BelegNr = " & auftrag.Nr & " and KzAufgabe <> 0 and KzErledigt = 0 and Beschreibung = '" & Replace(t_Beschreibung, "'", "''") & "'"
-                ktl.Read(sWhere)
+                ktl.ReadByFilter(sWhere)
                 If ktl.NoMatch Then
 
 

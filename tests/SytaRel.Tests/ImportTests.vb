@@ -54,7 +54,12 @@ Public Class ImportTests
         Sql("hw_blgeinst", "INSERT INTO Lohnarten(LohnartNr,Bez,KzStd) VALUES('81','Normalstunde',1)")
         Dim f As String = Put("auftrag", "Z81002-1", "{""Arbeitszeit"":[{""ArbeitszeitGUID"":""a1b2c3d4-3333-4000-8000-000000081002"",""MitarbNr"":""81"",""VonDatumZeit"":""05.03.2026 07:30:00"",""BisDatumZeit"":""05.03.2026 12:00:00"",""Pause"":""30.12.1899 00:30:00"",""Stunden"":""4"",""Arbeiten"":""Heizung entlüftet"",""LohnartNr"":""81"",""AuftragNr"":""A81002"",""Deleted"":""false""}]}")
 
-        ImpAuf_List()
+        cEinst.AndroidEinst_ZeitenCopy2Pos = True
+        Try
+            ImpAuf_List()
+        Finally
+            cEinst.AndroidEinst_ZeitenCopy2Pos = False
+        End Try
 
         Using rd As MySqlDataReader = MySqlHelper.ExecuteReader(cEinst.GetConnStr("hw_arbeit"), "SELECT * FROM Arbeitsbericht WHERE GUID = 'a1b2c3d4-3333-4000-8000-000000081002'")
             Assert.True(rd.Read())
@@ -67,6 +72,9 @@ Public Class ImportTests
             Assert.Equal(4.0, rd("Stunden"))
             Assert.Equal(192.0, rd("LohnProStdGes"))
             Assert.Equal(120.0, rd("DMGesamt"))
+            Assert.True(CBool(rd("KzÜbernommen")))
+            ' the hours went into the order as a labour position
+            Assert.Equal(4.0, Sql("hw_auftrag", "SELECT Menge FROM AuftragPos WHERE Kostenart = 94 AND PosiD = " & CInt(rd("PosID"))))
         End Using
         Assert.True(File.Exists(f & ".abgeholt"))
     End Sub
@@ -138,6 +146,46 @@ Public Class ImportTests
 
         ImpDok_List()
         Assert.Equal(iNr, Sql("hw_briefe", "SELECT BelegNr FROM DokumentDateien WHERE DateiNr = 'a1b2c3d4-8888-4000-8000-000000081006' AND Suchwort2 = 'Korrigiert'"))
+    End Sub
+
+    <Fact>
+    Public Sub BerechneterAuftrag_InRechnungKopiert_WirdAbgewiesenUndQuittiert()
+        Assert.True(Einlesen())
+        Sql("hw_projekt", "INSERT INTO StatusAbarbeitung(Status,MasterStatus) VALUES('95 abgerechnet','05 Berechnet')")
+        Dim sBerechnet As String = New Tab_StatusAbarbeitung().getStatusByMaster("05 Berechnet")
+        Auftrag(81007)
+        Sql("hw_auftrag", "UPDATE Auftrag SET StatusAbarbeitung = '" & sBerechnet & "' WHERE Nr = 81007")
+        Sql("hw_projekt", "INSERT INTO BelegCopy(QBelegart,QBelegNr,ZBelegart,ZBelegNr) VALUES('Auftrag',81007,'Rechnung',7)")
+        Dim f As String = Put("auftrag", "A81007", "{""Auftrag"":[{""AuftragNr"":""A81007"",""AuftragTyp"":""A"",""MitarbNr"":""7"",""Status"":""05""}],""AuftragPos"":[{""PosGUID"":""a1b2c3d4-9999-4000-8000-000000081007"",""Kurztext"":""nachträglich"",""Menge"":""1""}]}")
+
+        ImpAuf_List()
+
+        Assert.Equal(0L, Sql("hw_auftrag", "SELECT COUNT(*) FROM AuftragPos WHERE posGUID = 'a1b2c3d4-9999-4000-8000-000000081007'"))
+        Assert.Equal("Mobil gesendet", Sql("hw_auftrag", "SELECT Status FROM Auftrag WHERE Nr = 81007"))
+        Assert.Contains("bereits in eine Rechnung kopiert", CStr(Sql("hw_projekt", "SELECT Fehler FROM MobilStatus WHERE KzFehler = 1 AND KeyID = 81007")))
+        Assert.True(File.Exists(f & ".abgeholt"))
+    End Sub
+
+    <Fact>
+    Public Sub Auftrag_MitAnlageMesswertUndNotiz_GibtWartungUndAufgabe()
+        Assert.True(Einlesen())
+        Auftrag(81008)
+        Sql("hw_adressen", "INSERT INTO KdnObj(KundenNr,Objekt) VALUES(10001,'Haus 81008')")
+        Put("auftrag", "A81008", "{""Auftrag"":[{""AuftragNr"":""A81008"",""AuftragTyp"":""A"",""MitarbNr"":""7"",""Status"":""04"",""StatusU"":""in Arbeit"",""AbgeschlossenDat"":""05.03.2026 16:30:00"",""Notiz"":""Bitte Ersatzteil bestellen"",""AnlGUID"":""a1b2c3d4-aaaa-4000-8000-000000081008""}]," &
+            """Anlagen"":[{""AnlGUID"":""a1b2c3d4-aaaa-4000-8000-000000081008"",""AnlKdnNr"":""10001"",""AnlObjekt"":""Haus 81008"",""AnlTypeBez"":""Gastherme"",""Anl01"":""Vaillant""}]," &
+            """AnlagenMesswerte"":[{""MesswGUID"":""a1b2c3d4-bbbb-4000-8000-000000081008"",""MesswAnlGUID"":""a1b2c3d4-aaaa-4000-8000-000000081008"",""MesswDatum"":""04.03.2026 10:00:00"",""MesswMitarbeiterNr"":""7"",""Messw01"":""1.5""}]}")
+        cEinst.Mobil_NotizMitarbeiterNr = 3
+        cEinst.RegelLetzteWartung = 2
+        Try
+            ImpAuf_List()
+        Finally
+            cEinst.Mobil_NotizMitarbeiterNr = 0
+            cEinst.RegelLetzteWartung = 0
+        End Try
+
+        ' rule 2: the last service is the newest measurement, not the order's end
+        Assert.Equal(New Date(2026, 3, 4, 10, 0, 0), Sql("hw_adressen", "SELECT a.LetzteWartung FROM Anlagen a JOIN AnlagenMesswerte m ON m.AnlID = a.AnlID WHERE m.GUID = 'a1b2c3d4-bbbb-4000-8000-000000081008'"))
+        Assert.Equal(3, Sql("hw_adressen", "SELECT MitarbeiterNr FROM KalenderTermine WHERE KzAufgabe <> 0 AND Belegart = 'Auftrag' AND BelegNr = 81008"))
     End Sub
 
 End Class
