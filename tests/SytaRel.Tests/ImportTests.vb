@@ -27,7 +27,7 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub Auftrag_MitPositionMaterialUndStatus()
+    Public Sub Order_WithPositionMaterialAndStatus()
         Assert.True(Einlesen())
         Auftrag(81001)
         Dim f As String = Put("auftrag", "A81001", "{""Auftrag"":[{""AuftragNr"":""A81001"",""AuftragTyp"":""A"",""Datum"":""02.03.2026 00:00:00"",""MitarbNr"":""7"",""Status"":""05"",""StatusU"":""erledigt"",""StatusDatumZeit"":""05.03.2026 16:30:00"",""AbgeschlossenDat"":""05.03.2026 16:30:00"",""Notiz"":""Kunde wünscht Rückruf"",""AuftragText"":""Heizung prüfen"",""AuftragTextDurchgef"":""Ventil getauscht"",""KdnNr"":""10001"",""KdnName1"":""Muster GmbH""}]," &
@@ -46,7 +46,7 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub Arbeitszeit_WirdArbeitsberichtZumAuftrag()
+    Public Sub WorkingTime_BecomesArbeitsberichtAndLabourPosition()
         Assert.True(Einlesen())
         Auftrag(81002)
         Sql("hw_adressen", "INSERT INTO Mitarb(Nr,Name1,LohnGrp) VALUES(81,'Monteur 81',81)")
@@ -80,7 +80,7 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub Dokument_LandetImDokumentordner()
+    Public Sub Document_LandsInDocumentFolderWithRow()
         Assert.True(Einlesen())
         Auftrag(81003)
         Dim f As String = Put("dokument", "a1b2c3d4-4444-4000-8000-000000081003", "{""DokumentDatei"":[{""DateiGUID"":""a1b2c3d4-4444-4000-8000-000000081003"",""AuftragNr"":""A81003"",""DateiBez"":""Foto Heizraum"",""DateiEndung"":""png"",""DatumZeit"":""2026-03-05T10:15:00"",""DateiKByte"":""1"",""DateiName"":""/storage/emulated/0/DCIM/IMG_81003.png"",""KzImage"":true,""Beschreibung"":"""",""Daten"":""iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9awAAAABJRU5ErkJggg==""}]}")
@@ -94,25 +94,28 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub Auftragsliste_MitFehlernummer_WirdGeloggtUndNichtsImportiert()
+    Public Sub OrderListWithErrorNumber_IsLoggedAndNothingImported()
         Assert.True(Einlesen())
         Auftrag(81004)
         Dim sPw As String = Path.Combine(Transfer, "1000", "pw.txt")
         File.WriteAllText(sPw, "anderes")
         Dim f As String = Put("auftrag", "A81004", "{""Auftrag"":[{""AuftragNr"":""A81004"",""AuftragTyp"":""A"",""MitarbNr"":""7"",""Status"":""05""}]}")
+        Dim sLog As String = Path.Combine(modAf.ApplicationPath(), "Error.txt")
+        Dim n As Integer = If(File.Exists(sLog), CInt(New FileInfo(sLog).Length), 0)
         Try
             ImpAuf_List()
+            Assert.True(File.Exists(f))
         Finally
             File.Delete(sPw)
             File.Delete(f)
         End Try
 
-        Assert.Contains("Anmeldung der Firma 1000 fehlgeschlagen", File.ReadAllText(Path.Combine(modAf.ApplicationPath(), "Error.txt")))
+        Assert.Contains("Anmeldung der Firma 1000 fehlgeschlagen", Text.Encoding.UTF8.GetString(File.ReadAllBytes(sLog).Skip(n).ToArray()))
         Assert.Equal("Mobil gesendet", Sql("hw_auftrag", "SELECT Status FROM Auftrag WHERE Nr = 81004"))
     End Sub
 
     <Fact>
-    Public Sub BuOAuftrag_MitPositionUndStatus()
+    Public Sub BuOOrder_UpdatesOrderPositionAndHistory()
         Assert.True(Einlesen())
         Sql("hw_auftrag", "INSERT INTO BuO_Auftrag(Nr,KundenNr,StatusAbarbeitung,Kostenstelle) VALUES(81005,10001,'03','100')")
         Dim f As String = Put("auftrag", "81005", "{""Auftrag"":[{""AuftragNr"":""81005"",""AuftragTyp"":""B"",""MitarbNr"":""7"",""Status"":""06"",""StatusU"":""erledigt"",""StatusDatumZeit"":""05.03.2026 16:30:00"",""Notiz"":""Schaden behoben"",""AuftragTextDurchgef"":""Dichtung ersetzt""}]," &
@@ -132,7 +135,7 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub NeuerAuftragVomGeraet_BekommtNeueNummer_DokumentFolgt()
+    Public Sub OrderFromDevice_GetsNewNumber_DocumentFollows()
         Assert.True(Einlesen())
         Put("dokument", "a1b2c3d4-8888-4000-8000-000000081006", "{""DokumentDatei"":[{""DateiGUID"":""a1b2c3d4-8888-4000-8000-000000081006"",""AuftragNr"":""M81006-7-1"",""DateiBez"":""Foto Zähler"",""DateiEndung"":""png"",""DatumZeit"":""2026-03-06T09:05:00"",""DateiKByte"":""1"",""DateiName"":""IMG_81006.png"",""Daten"":""iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mNk+M9QDwADhgGAWjR9awAAAABJRU5ErkJggg==""}]}")
         ImpDok_List()
@@ -149,7 +152,7 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub BerechneterAuftrag_InRechnungKopiert_WirdAbgewiesenUndQuittiert()
+    Public Sub BilledOrderCopiedToInvoice_IsRefusedButConfirmed()
         Assert.True(Einlesen())
         Sql("hw_projekt", "INSERT INTO StatusAbarbeitung(Status,MasterStatus) VALUES('95 abgerechnet','05 Berechnet')")
         Dim sBerechnet As String = New Tab_StatusAbarbeitung().getStatusByMaster("05 Berechnet")
@@ -167,7 +170,7 @@ Public Class ImportTests
     End Sub
 
     <Fact>
-    Public Sub Auftrag_MitAnlageMesswertUndNotiz_GibtWartungUndAufgabe()
+    Public Sub Order_WithEquipmentMeasurementAndNote_SetsServiceDateAndTask()
         Assert.True(Einlesen())
         Auftrag(81008)
         Sql("hw_adressen", "INSERT INTO KdnObj(KundenNr,Objekt) VALUES(10001,'Haus 81008')")
