@@ -598,7 +598,7 @@ Module modImport
                     If mob.FillOK Then
 
                         If cEinst.IsBuO_BA Or cEinst.IsBuO_BA Then
-
+                            Call ImpBuO_Auftrag(JsonConvert.DeserializeObject(Of DataSet)(sJson), mob, respMitarbNr, respAuftragNr, ws.TempFile)
                         Else
 
                             ' Types "A", "M" and empty import as Auftrag, and "W" as WaBericht.
@@ -1824,7 +1824,7 @@ Module modImport
 
                 Dim ktl As New Tab_KalenderTermine
                 Dim sWhere As String = "Belegart = '" & auftrag.Belegart & "' and BelegNr = " & auftrag.Nr & " and KzAufgabe <> 0 and KzErledigt = 0 and Beschreibung = '" & Replace(t_Beschreibung, "'", "''") & "'"
-                ktl.Read(sWhere)
+                ktl.ReadByFilter(sWhere)
                 If ktl.NoMatch Then
 
 
