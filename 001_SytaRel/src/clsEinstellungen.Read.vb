@@ -165,7 +165,7 @@ Partial Class clsEinstellungen
             Read_Werte(dt)
             Read_Google(dsEinfVar)
             Read_eTermin(dsEinfVar)
-            If cWSLog Is Nothing Then cWSLog = New clsWsLog
+            cWSLog = New clsWsLog ' on the data folder just read
             Return c_len(Ws_URL) > 0
         Catch ex As Exception
             msgError(ex, "Read_All")
