@@ -33,6 +33,7 @@ Partial Class SytaRel_Monitor
         Me.ToolStripSeparator1 = New System.Windows.Forms.ToolStripSeparator()
         Me.FehlerdateiPrüfenToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ConfigXMLÖffnenToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
+        Me.VersionToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator2 = New System.Windows.Forms.ToolStripSeparator()
         Me.BeendenToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.Timer1 = New System.Windows.Forms.Timer(Me.components)
@@ -50,7 +51,7 @@ Partial Class SytaRel_Monitor
         '
         'ContextMenuStrip1
         '
-        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusToolStripMenuItem, Me.ToolStripSeparator3, Me.SytaRelStartenToolStripMenuItem, Me.SytaRelBeendenToolStripMenuItem, Me.ToolStripSeparator1, Me.FehlerdateiPrüfenToolStripMenuItem, Me.ConfigXMLÖffnenToolStripMenuItem, Me.ToolStripSeparator2, Me.BeendenToolStripMenuItem})
+        Me.ContextMenuStrip1.Items.AddRange(New System.Windows.Forms.ToolStripItem() {Me.StatusToolStripMenuItem, Me.ToolStripSeparator3, Me.SytaRelStartenToolStripMenuItem, Me.SytaRelBeendenToolStripMenuItem, Me.ToolStripSeparator1, Me.FehlerdateiPrüfenToolStripMenuItem, Me.ConfigXMLÖffnenToolStripMenuItem, Me.VersionToolStripMenuItem, Me.ToolStripSeparator2, Me.BeendenToolStripMenuItem})
         Me.ContextMenuStrip1.Name = "ContextMenuStrip1"
         Me.ContextMenuStrip1.Size = New System.Drawing.Size(211, 154)
         '
@@ -96,6 +97,13 @@ Partial Class SytaRel_Monitor
         Me.ConfigXMLÖffnenToolStripMenuItem.Size = New System.Drawing.Size(210, 22)
         Me.ConfigXMLÖffnenToolStripMenuItem.Text = "Config-XML öffnen"
         '
+        'VersionToolStripMenuItem
+        '
+        Me.VersionToolStripMenuItem.ForeColor = System.Drawing.Color.Black
+        Me.VersionToolStripMenuItem.Name = "VersionToolStripMenuItem"
+        Me.VersionToolStripMenuItem.Size = New System.Drawing.Size(210, 22)
+        Me.VersionToolStripMenuItem.Text = "Version"
+        '
         'ToolStripSeparator2
         '
         Me.ToolStripSeparator2.Name = "ToolStripSeparator2"
@@ -133,6 +141,7 @@ Partial Class SytaRel_Monitor
     Friend WithEvents ToolStripSeparator1 As ToolStripSeparator
     Friend WithEvents FehlerdateiPrüfenToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ConfigXMLÖffnenToolStripMenuItem As ToolStripMenuItem
+    Friend WithEvents VersionToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents ToolStripSeparator2 As ToolStripSeparator
     Friend WithEvents BeendenToolStripMenuItem As ToolStripMenuItem
     Friend WithEvents StatusToolStripMenuItem As ToolStripMenuItem

@@ -34,7 +34,9 @@ Public Class SytaRel_Monitor
                     HandwerkPfadOriginal = objCls_INI.ReadValue("System", "ProgrammPfad", "", 1024)
                     DatenPfad = objCls_INI.ReadValue("System", "DatenPfad", "", 1024)
 
+                    Call getVersion(objCls_INI)
                     Versionstext = "Version: " & aktVersion
+                    If DownloadVersion <> "" Then Versionstext &= " - Version " & DownloadVersion & " muss installiert werden"
 
                     For Each Item As ToolStripItem In ContextMenuStrip1.Items
                         If Item.Text.StartsWith("Version") Then
@@ -188,6 +190,27 @@ Public Class SytaRel_Monitor
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' The service writes its version (Android_Vers_WinDienst) and the minimum one from the transfer
+    ''' service (Android_VersMin_WinDienst) into the ERP's settings table (catalog of the DATEN group);
+    ''' DownloadVersion is that minimum when it is higher.
+    ''' </summary>
+    Private Sub getVersion(ini As ConfigFile)
+        Try
+            Using conn As New MySql.Data.MySqlClient.MySqlConnection("server=" & ini.ReadValue("SQLServer", "server", "", 1024) & ";user=" & ini.ReadValue("SQLServer", "user", "", 1024) & ";pwd=" & ini.ReadValue("SQLServer", "password", "", 1024) & ";port=" & ini.ReadValue("SQLServer", "port", "3306", 1024) & ";database=" & ini.ReadValue("SQLServerKataloge", "DATEN", "", 1024))
+                conn.Open()
+                Dim cmd As New MySql.Data.MySqlClient.MySqlCommand("SELECT Wert FROM Stdrdwerte WHERE feld = @feld", conn)
+                cmd.Parameters.AddWithValue("@feld", "Android_Vers_WinDienst")
+                aktVersion = cmd.ExecuteScalar() & ""
+                cmd.Parameters("@feld").Value = "Android_VersMin_WinDienst"
+                Dim sMin As String = cmd.ExecuteScalar() & "", vMin, vIst As Version
+                If Version.TryParse(sMin, vMin) AndAlso Version.TryParse(aktVersion, vIst) AndAlso vMin > vIst Then DownloadVersion = sMin
+            End Using
+        Catch ex As Exception
+            WriteErrorLog(ex.Message & " " & ex.StackTrace)
+        End Try
+    End Sub
 
     Sub WriteErrorLog(ByVal ErrorMessage As String)
         Try
