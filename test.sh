@@ -20,7 +20,8 @@ export SYTAREL_TRANSFER_DATA="$T/transfer" SYTAREL_ETERMIN_DATA="$T/etermin"
 sleep 3
 cd tests/SytaRel.Tests/bin/Debug
 set +e
-mono xunit.console.exe SytaRel.Tests.dll -noappdomain -parallel none 2>&1 | tee "$T/xunit.log"
+# the monitor's tests build its window (never shown): WinForms under Mono needs an X display
+xvfb-run -a mono xunit.console.exe SytaRel.Tests.dll -noappdomain -parallel none 2>&1 | tee "$T/xunit.log"
 rc=${PIPESTATUS[0]}
 set -e
 line=$(grep -E "Total: [0-9]+" "$T/xunit.log" | tail -1)
