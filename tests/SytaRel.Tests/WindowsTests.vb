@@ -63,6 +63,7 @@ Public Class WindowsTests
             Assert.Equal("NotInstalled", SvcManager.Status("SytaRel"))
         Finally
             SvcManager.RemoveService("SytaRel")
+            Directory.Delete(erp, True)
         End Try
     End Sub
 
@@ -80,6 +81,7 @@ Public Class WindowsTests
         Setup.unInstallOldBackup()
         Assert.False(Setup.cEinst.bSuccess)
         Assert.Equal("Der Dienst SytaRelBackup ist nicht installiert", Setup.cEinst.ErrorText)
+        Directory.Delete(erp, True)
     End Sub
 
     <Fact>
@@ -109,6 +111,7 @@ Public Class WindowsTests
         Finally
             Setup.unInstall()
             SvcManager.RemoveService("SytaRel")
+            Directory.Delete(erp, True)
         End Try
     End Sub
 
