@@ -306,6 +306,7 @@ Public Class WsAndroid
                 LastErr = ex.Message
                 MobilStatus_SetSendefehler(ex.Message & " " & ex.StackTrace)
                 msgError(ex)
+                Return OK
             End Try
 
             ' A rejection by the service goes both to the mobile status and to the log.
@@ -357,6 +358,7 @@ Public Class WsAndroid
                 LastErr = ex.Message
                 MobilStatus_SetSendefehler(ex.Message & " " & ex.StackTrace)
                 msgError(ex)
+                Return OK
             End Try
 
             If ret.ErrorNr = 99 Then
@@ -404,6 +406,7 @@ Public Class WsAndroid
                 c.Abort()
                 MobilStatus_SetSendefehler(ex.Message & " " & ex.StackTrace)
                 msgError(ex)
+                LastErr = ex.Message : Return OK
             End Try
 
             ' Unlike orders and working times, a rejected document is only logged and not written
@@ -452,6 +455,7 @@ Public Class WsAndroid
                 LastErr = ex.Message
                 MobilStatus_SetSendefehler(ex.Message & " " & ex.StackTrace)
                 msgError(ex)
+                Return OK
             End Try
 
             If ret.ErrorNr = 99 Then

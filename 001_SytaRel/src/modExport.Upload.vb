@@ -75,8 +75,11 @@ Partial Module modExport
                 MobilStatus_SetSendefehler("Keine Stammdaten für " & sBelegart)
                 Return False
             End If
-            Return ExportStammdaten(cEinst.MySQL_Server, cEinst.MySQL_User, cEinst.MySQL_PW, cEinst.MySQL_Port, DB_Check_Init(sDBGrp).MySQL_DB,
-                                    False, sTabelle, c_MySQLFilter(sFilter), sMitarbListe, sMitarbListe = "")
+            If ExportStammdaten(cEinst.MySQL_Server, cEinst.MySQL_User, cEinst.MySQL_PW, cEinst.MySQL_Port, DB_Check_Init(sDBGrp).MySQL_DB,
+                                False, sTabelle, c_MySQLFilter(sFilter), sMitarbListe, sMitarbListe = "") Then Return True
+            ' Export_Tabelle only logs its errors (and sends no empty table): keep one in the entry.
+            If c_len(MobilSpool_Item?.Sendefehler) = 0 Then MobilStatus_SetSendefehler("Stammdaten " & sTabelle & " nicht gesendet (siehe Error.txt)")
+            Return False
         Catch ex As Exception
             MobilStatus_SetSendefehler(ex.Message & " " & ex.StackTrace)
             msgError(ex)
@@ -209,10 +212,14 @@ Partial Module modExport
     End Function
 
     ''' <summary>
-    ''' A file below the ERP's letters folder as Base64.
+    ''' A file below the ERP's letters folder as Base64; "" when it can't be read.
     ''' </summary>
     Public Function ConvertFileToBase64(sRelPfad As String) As String
-        Return Convert.ToBase64String(File.ReadAllBytes(Path.Combine(cEinst.PathBriefe, sRelPfad)))
+        Try
+            Return Convert.ToBase64String(File.ReadAllBytes(Path.Combine(cEinst.PathBriefe, sRelPfad)))
+        Catch ex As Exception
+            Return "" ' Exp_DokumentDatei reports an unreadable file itself
+        End Try
     End Function
 
     ''' <summary>

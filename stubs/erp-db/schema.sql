@@ -59,7 +59,7 @@ CREATE TABLE IF NOT EXISTS hw_auftrag.AuftragTitel(TiteliD INT AUTO_INCREMENT PR
 CREATE TABLE IF NOT EXISTS hw_auftrag.AuftragAufmass(AufmassID INT AUTO_INCREMENT PRIMARY KEY,AufmassNr INT,PosID INT,Ort VARCHAR(40),ZeilenNr INT,ZeilenArt INT,Ergebnis DOUBLE,a DOUBLE,b DOUBLE,c DOUBLE,d DOUBLE,WerkzeugNr VARCHAR(20),FormelID INT,BelegNr INT,Zeile TEXT,SegmentRest DOUBLE,SegmentVerbrauch DOUBLE,WerkzeugKosten DOUBLE,IstMin DOUBLE);
 CREATE TABLE IF NOT EXISTS hw_auftrag.AuftragAufmassOrte(Nr INT,Ort VARCHAR(40),Beschreibung TEXT);
 CREATE TABLE IF NOT EXISTS hw_auftrag.AuftragPosAufschlag(PosAufschlagID INT AUTO_INCREMENT PRIMARY KEY,PosID INT,AufschlagNr VARCHAR(20),Text VARCHAR(30),Aufschlagsatz DOUBLE,Aufschlag DOUBLE);
-CREATE TABLE IF NOT EXISTS hw_auftrag.AuftragPos_Deleted(ID INT AUTO_INCREMENT PRIMARY KEY,posGUID VARCHAR(36),BelegNr INT,User VARCHAR(100),Bemerkungen TEXT,Zeitpunkt DATETIME);
+CREATE TABLE IF NOT EXISTS hw_auftrag.AuftragPos_Deleted(ID INT AUTO_INCREMENT PRIMARY KEY,posGUID VARCHAR(36),BelegNr INT,ParentID INT,User VARCHAR(100),Bemerkungen TEXT,Zeitpunkt DATETIME);
 CREATE TABLE IF NOT EXISTS hw_auftrag.AuftragStatusAbarbeitungHis(GUID VARCHAR(36),Nr INT,Status VARCHAR(50),StatusU VARCHAR(50),StatusDatumZeit DATETIME,Sachbearbeiter VARCHAR(20),StatusBemerkungen TEXT,Wiedervorlage DATETIME,Kategorie VARCHAR(50));
 CREATE DATABASE IF NOT EXISTS hw_wartung;
 CREATE TABLE IF NOT EXISTS hw_wartung.WaBericht LIKE hw_auftrag.Auftrag;

@@ -16,7 +16,7 @@ W=$(R Ws_URL http://127.0.0.1:8733/TransferService.svc Ws_Firma_User 1000 Ws_Fir
   GoogleCal_AutoSync 0 GoogleCal_syncIntervall 1 Google_KalenderSyncTage 30 \
   eTermin_AutoSync -1 eTermin_SyncIntervall 1 eTermin_BasisUrl http://127.0.0.1:8744/ eTermin_SyncAktiv -1 eTermin_SyncTage 30 \
   MWSt 19 LohnHptGrp 1 LohnGrp 1 LohnartNr 1 StdME Std ZahlZiel 14 KzAutoNum -1 AutoNumStep 10 ErloesGrp 1 \
-  BelegHis_Taglohn -1 BelegHis_Projekt -1 BelegHis_Tage 365 AndroidEinst_BuOMaxHisCount 5)
+  BelegHis_Taglohn -1 BelegHis_Projekt -1 BelegHis_Tage 365 BelegHis_Belegarten "Angebot;Auftrag;Rechnung" AndroidEinst_BuOMaxHisCount 5)
 B=$(R Mo -1 Di -1 Mi -1 Do -1 Fr -1 Sa -1 So -1 StartZeit 02:00 Path "$E/Backup/" Instanzen 3 DumpExePath /usr/bin/)
 i=0; for g in adressen projekt material auftrag wartung blgeinst daten arbeit briefe set rechnung liefers gutschr bestell angebot; do
   i=$((i+1)); B="$B$(R DB$i hw_$g)"; done

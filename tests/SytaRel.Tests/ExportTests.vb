@@ -1,0 +1,89 @@
+Imports MySql.Data.MySqlClient
+Imports Newtonsoft.Json.Linq
+
+''' <summary>
+''' Export to the app (modExport.Exp, as ExportDo runs it each pass) against the ERP and transfer
+''' stand-ins; FirmaNr is the setting Ws_Firma_User (1000).
+''' </summary>
+Public Class ExportTests
+
+    Private Shared Function Sql(sGrp As String, sSQL As String, ParamArray p() As Object) As Object
+        Using c As MySqlConnection = DB_Check_Init(sGrp).getConnMySQL(), cmd As New MySqlCommand(sSQL, c)
+            For i As Integer = 0 To p.Length - 1 : cmd.Parameters.AddWithValue("@p" & i, p(i)) : Next
+            c.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Shared Function Spool(sBelegart As String, sBelegNr As String, iMitarb As Integer) As Integer
+        Return CInt(Sql("PROJEKT", "INSERT INTO MobilSpool(Belegart,BelegNr,MitarbNr,Erstellt,MobilApp) VALUES(@p0,@p1,@p2,NOW(),'Android'); SELECT LAST_INSERT_ID()", sBelegart, sBelegNr, iMitarb))
+    End Function
+
+    Private Shared Function Stand(ParamArray parts() As String) As String
+        Return Path.Combine({Environment.GetEnvironmentVariable("SYTAREL_TRANSFER_DATA"), "1000", "fromFirma"}.Concat(parts).ToArray())
+    End Function
+
+    Private Shared Sub Auftrag(iNr As Integer, iKdn As Integer)
+        Sql("PROJEKT", "INSERT INTO StatusAbarbeitung(Status,MasterStatus) SELECT '01 Angelegt','01 Angelegt' FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM StatusAbarbeitung WHERE Status='01 Angelegt')")
+        Sql("ADRESSEN", "INSERT INTO Kdn(Nr,Matchcode,Name1,Tel4) VALUES(@p0,'MUELLER','Müller GmbH','info@mueller.example')", iKdn)
+        Sql("AUFTRAG", "INSERT INTO Auftrag(Nr,KundenNr,Objekt,MitarbNr,Datum,StatusAbarbeitung,Vortext) VALUES(@p0,@p1,'',7,NOW(),'01 Angelegt','Heizung warten')", iNr, iKdn)
+        Dim t As Object = Sql("AUFTRAG", "INSERT INTO AuftragTitel(Nr,TitelNr,TitelBez) VALUES(@p0,'1','Arbeiten'); SELECT LAST_INSERT_ID()", iNr)
+        Sql("AUFTRAG", "INSERT INTO AuftragPos(TiteliD,PosNrInt,PosNr,PosArt,Text,Menge,ME) VALUES(@p0,1,'1','Normal','Brenner reinigen',2,'Std'),(@p0,2,'2','Normal','Dichtung',1,'St')", t)
+    End Sub
+
+    <Fact>
+    Public Sub Auftrag_GehtMitPositionenAnDenServer()
+        Assert.True(Einlesen())
+        Auftrag(7101, 7101)
+        Dim id As Integer = Spool("Auftrag", "7101", 7)
+        ExportDo(cEinst.dsEinfVar)
+        Dim sFile As String = Stand("auftrag", "7", "A7101.json")
+        Assert.True(File.Exists(sFile))
+        Dim j As JObject = JObject.Parse(JObject.Parse(File.ReadAllText(sFile))("Daten").ToString())
+        Assert.Equal("A7101", j("Auftrag")(0)("AuftragNr").ToString())
+        Assert.Equal({"Brenner reinigen", "Dichtung"}, j("AuftragPos").Select(Function(p) p("Kurztext").ToString()).ToArray())
+        Assert.Equal("Müller GmbH", j("Kdn")(0)("KdnName1").ToString())
+        Dim s As New Tab_MobilSpool(id)
+        Assert.NotEqual(Nothing, s.Gesendet)
+        Assert.Equal("", s.Sendefehler)
+    End Sub
+
+    <Fact>
+    Public Sub Mitarbeiter_GehenAlsTabelleAnDenServer()
+        Assert.True(Einlesen())
+        Sql("ADRESSEN", "INSERT INTO Mitarb(Nr,Matchcode,Name1) VALUES(7201,'HUBER','Hans Huber')")
+        Dim id As Integer = Spool("Mitarb", "", 0)
+        ' modStammdaten keeps a copy of the table in TEMP beside the ERP folder when run from its
+        ' SytaRel folder, as the service is
+        Dim sCwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = Directory.CreateDirectory(ErpPfad & "SytaRel").FullName
+        Directory.CreateDirectory(ErpPfad & "../TEMP")
+        Try
+            ExportDo(cEinst.dsEinfVar)
+        Finally
+            Environment.CurrentDirectory = sCwd
+        End Try
+        Dim sFile As String = Stand("stamm", "Mitarb.json")
+        Assert.True(File.Exists(sFile))
+        Dim j As JObject = JObject.Parse(File.ReadAllText(sFile))
+        Assert.Contains(JArray.Parse(j("Daten").ToString()), Function(r) r("Nr").ToString() = "7201" AndAlso r("Matchcode").ToString() = "HUBER")
+        Assert.NotEqual(Nothing, New Tab_MobilSpool(id).Gesendet)
+    End Sub
+
+    <Fact>
+    Public Sub Sendefehler_BleibtUndWirdNichtNochmalGesendet()
+        Assert.True(Einlesen())
+        Auftrag(7301, 7301)
+        Dim id As Integer = Spool("Auftrag", "7301", 7)
+        cEinst.Ws_URL = "http://127.0.0.1:1/TransferService.svc"
+        ExportDo(cEinst.dsEinfVar)
+        Dim s As New Tab_MobilSpool(id)
+        Assert.Equal(Nothing, s.Gesendet)
+        Assert.NotEqual("", s.Sendefehler)
+        Assert.True(Einlesen())
+        ExportDo(cEinst.dsEinfVar)
+        Assert.False(File.Exists(Stand("auftrag", "7", "A7301.json")))
+        Assert.Equal(Nothing, New Tab_MobilSpool(id).Gesendet)
+    End Sub
+
+End Class
