@@ -75,15 +75,30 @@ Public Class ExportTests
         Assert.True(Einlesen())
         Auftrag(7301, 7301)
         Dim id As Integer = Spool("Auftrag", "7301", 7)
-        cEinst.Ws_URL = "http://127.0.0.1:1/TransferService.svc"
+        cEinst.Ws_URL = "http://127.0.0.1:1/TransferService.svc" ' nothing listens there
         ExportDo(cEinst.dsEinfVar)
+        Assert.True(Einlesen())
         Dim s As New Tab_MobilSpool(id)
         Assert.Equal(Nothing, s.Gesendet)
         Assert.NotEqual("", s.Sendefehler)
-        Assert.True(Einlesen())
         ExportDo(cEinst.dsEinfVar)
         Assert.False(File.Exists(Stand("auftrag", "7", "A7301.json")))
         Assert.Equal(Nothing, New Tab_MobilSpool(id).Gesendet)
+    End Sub
+
+    <Fact>
+    Public Sub UnlesbaresDokumentUndFehlerhafteStammdaten_BehaltenIhrenSendefehler()
+        Assert.True(Einlesen())
+        Sql("BRIEFE", "INSERT INTO DokumentDateien(DateiNr,DateiBez,DateiName,Belegart,BelegNr) VALUES('D7401','Foto','fehlt7401.jpg','Auftrag',7401)")
+        Dim idDok As Integer = Spool("Dokument", "D7401", 7)
+        Dim idStamm As Integer = Spool("DokumentDateien_APP", "", 0)
+        Sql("PROJEKT", "UPDATE MobilSpool SET TabFilter='Unbekannt = 1' WHERE ID=@p0", idStamm)
+        ExportDo(cEinst.dsEinfVar)
+        Dim dok As New Tab_MobilSpool(idDok), stamm As New Tab_MobilSpool(idStamm)
+        Assert.Contains("kann nicht zugegriffen werden", dok.Sendefehler)
+        Assert.NotEqual("", stamm.Sendefehler)
+        Assert.Equal(Nothing, dok.Gesendet)
+        Assert.Equal(Nothing, stamm.Gesendet)
     End Sub
 
 End Class
