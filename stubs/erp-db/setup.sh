@@ -7,6 +7,8 @@ set -e
 H=$(cd "$(dirname "$0")" && pwd)
 E=$(realpath -m "${1:-/tmp/sytarel-erp}")
 mkdir -p "$E"/Daten/{Temp,Impex,Briefe/Dokumente} "$E"/Backup
+# modStammdaten keeps a copy of each sent table in TEMP beside the ERP folder (service in <ERP>/SytaRel)
+mkdir -p "$(dirname "$E")/TEMP"
 sed "/^;/!s#@ERP@#$E#g" "$H/hw2000.ini" > "$E/hw2000.ini"
 [ "$(mysql -uroot -N -e "SELECT @@lower_case_table_names")" = 1 ] || echo "warning: MariaDB runs without lower_case_table_names=1 (use start-mariadb.sh)" >&2
 mysql -uroot < "$H/schema.sql"
