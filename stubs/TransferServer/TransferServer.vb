@@ -72,7 +72,8 @@ Public Class TransferServer
     End Function
 
     Public Function GetAuftraegeFirma(r As AuftragRequest) As Firma_AuftragsListeResponse Implements ITransferService.GetAuftraegeFirma
-        If Refused(r.FirmaNr, r.PW) IsNot Nothing Then Return New Firma_AuftragsListeResponse With {.ErrorNr = 99, .ErrorText = Refused(r.FirmaNr, r.PW)}
+        Dim sFehler = Refused(r.FirmaNr, r.PW)
+        If sFehler IsNot Nothing Then Return New Firma_AuftragsListeResponse With {.ErrorNr = 99, .ErrorText = sFehler}
         Return New Firma_AuftragsListeResponse With {.List = Pending(r.FirmaNr, "auftrag").Select(Function(f) New AuftragList With {.Nr = Path.GetFileNameWithoutExtension(f), .MitarbNr = Path.GetFileName(Path.GetDirectoryName(f))}).ToArray()}
     End Function
 
@@ -94,7 +95,8 @@ Public Class TransferServer
     End Function
 
     Public Function GetDokumenteFirma(r As DokumentRequest) As Firma_DokumenteListeResponse Implements ITransferService.GetDokumenteFirma
-        If Refused(r.FirmaNr, r.PW) IsNot Nothing Then Return New Firma_DokumenteListeResponse With {.ErrorNr = 99, .ErrorText = Refused(r.FirmaNr, r.PW)}
+        Dim sFehler = Refused(r.FirmaNr, r.PW)
+        If sFehler IsNot Nothing Then Return New Firma_DokumenteListeResponse With {.ErrorNr = 99, .ErrorText = sFehler}
         Return New Firma_DokumenteListeResponse With {.List = Pending(r.FirmaNr, "dokument").Select(Function(f) New DokumentList With {.DateiNr = Path.GetFileNameWithoutExtension(f), .MitarbNr = Path.GetFileName(Path.GetDirectoryName(f))}).ToArray()}
     End Function
 
