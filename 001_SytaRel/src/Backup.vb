@@ -303,6 +303,7 @@ Public Class Backup
       ' Folders rotate 1..mInstanzen: with 3 instances and last 3, the next is 1.
       If mInstanz > mInstanzen Then mInstanz = 1
       mPpt.SetWert("MySQLBackup_InstanzLast", mInstanz, "MySQLBackup")
+      mInstanzLast = mInstanz
       s = c_path(mPath, "") & mInstanz & "\"
       Path_Create(s)
     Catch ex As Exception
