@@ -534,7 +534,7 @@ Public Class Cmd14_GoogleCal
             termin.GoogleEditUrl = c_str(gEvent.HtmlLink)
             termin.LastUpdatedUser = "Google sync"
             ' Records Google's change time so the next comparison sees both sides as equal.
-            termin.LastUpdated = c_Date(gEvent.Updated)
+            termin.LastUpdated = c_DateRoundSec(gEvent.Updated)
 
             termin.VonDatum = c_DateOnly(gEvent.Start.DateTime)
             termin.VonZeit = c_Time(gEvent.Start.DateTime)
@@ -597,7 +597,7 @@ Public Class Cmd14_GoogleCal
         Dim retval As Boolean = False
 
         Try
-            termin.DeleteU()
+            If Not termin.DeleteU() Then Return retval
             termin.LastUpdatedUser = "Google sync"
             termin.GoogleSyncMaster = "Google"
             termin.GoogleSyncTime = DateTime.Now
