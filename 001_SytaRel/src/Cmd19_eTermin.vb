@@ -22,7 +22,7 @@ Public Class Cmd19_eTermin
 
     ''' <summary>
     ''' Reads the keys, URL and sync settings from the settings table. If reading fails, the
-    ''' exception is swallowed and the remaining fields keep their initial values (_SyncTage 7,
+    ''' exception is reported through msgError and the remaining fields keep their initial values (_SyncTage 7,
     ''' empty keys and URL).
     ''' </summary>
     Sub New()
@@ -43,7 +43,7 @@ Public Class Cmd19_eTermin
             If _SyncTage < 7 Then _SyncTage = 7
 
         Catch ex As Exception
-
+            msgError(ex, "")
         End Try
     End Sub
 
@@ -88,18 +88,23 @@ Public Class Cmd19_eTermin
             ' Only employees with SyncAktiv set are synchronised.
             Dim TabM As New Tab_eTermin_MitarbList("SyncAktiv <> 0", "")
 
+            Dim sFehler As String = ""
             For Each Mitarb In TabM.Items
                 ' Order per employee: new and changed appointments first, then deletions, then the
                 ' import. Appointments sent in this run therefore already have their sync data
                 ' saved when the import reads the service's list.
                 erg = HC.Exp_Appointment(Mitarb.CalendarID, Mitarb.CalendarName, Mitarb.MitarbNr)
+                If c_len(erg.ErrorMsg) Then sFehler &= erg.ErrorMsg & vbNewLine
                 erg = HC.Exp_Appointment_Del(Mitarb.MitarbNr)
+                If c_len(erg.ErrorMsg) Then sFehler &= erg.ErrorMsg & vbNewLine
                 erg = HC.Imp_Appointment_Get(Mitarb.MitarbNr, Mitarb.CalendarID, bycreationdate)
+                If c_len(erg.ErrorMsg) Then sFehler &= erg.ErrorMsg & vbNewLine
             Next
 
-            ' Each call above replaces erg, so only the last call's result and error text reach
+            ' The error texts of all calls above are collected, so every failure reaches
             ' Tab_Log.Ende.
-            erg.isOK = True
+            erg.isOK = (sFehler = "")
+            erg.ErrorMsg = sFehler
             Tab_Log.Ende(erg)
 
         Catch ex As Exception
@@ -136,16 +141,21 @@ Public Class Cmd19_eTermin
 
             Dim TabM As New Tab_eTermin_MitarbList("SyncAktiv <> 0", "")
 
+            Dim sFehler As String = ""
             For Each Mitarb In TabM.Items
                 erg = HC.Exp_Appointment(Mitarb.CalendarID, Mitarb.CalendarName, Mitarb.MitarbNr)
+                If c_len(erg.ErrorMsg) Then sFehler &= erg.ErrorMsg & vbNewLine
                 erg = HC.Exp_Appointment_Del(Mitarb.MitarbNr)
+                If c_len(erg.ErrorMsg) Then sFehler &= erg.ErrorMsg & vbNewLine
             Next
 
             ' Runs once after all employees, because one token covers every calendar. Which
             ' employee an appointment belongs to is resolved inside from its CalendarID.
             erg = HC.Imp_AppointmentSync_Get(Synctoken)
+            If c_len(erg.ErrorMsg) Then sFehler &= erg.ErrorMsg & vbNewLine
 
-            erg.isOK = True
+            erg.isOK = (sFehler = "")
+            erg.ErrorMsg = sFehler
             Tab_Log.Ende(erg)
 
         Catch ex As Exception
@@ -270,8 +280,8 @@ Public Class Cmd19_eTermin
             Action = "appointment"
             ' All data travels in the query string. The request body stays empty.
             Param = "?start=" & post.start & "&end=" & post.end & "&calendarid=" & post.calendarid & "&calendarname=" & post.calendarname & "&notes=" & post.notes &
-                "&street=" & post.street & "&zip=" & post.zip & "&city=" & post.city & "&lastname=" & post.lastname & "&phone=" & post.phone &
-                "&additional1=" & post.additional1 & "&additional2=" & post.additional2 & "&email=" & post.email
+                "&street=" & c_UriStr(post.street) & "&zip=" & c_UriStr(post.zip) & "&city=" & c_UriStr(post.city) & "&lastname=" & c_UriStr(post.lastname) & "&phone=" & c_UriStr(post.phone) &
+                "&additional1=" & c_UriStr(post.additional1) & "&additional2=" & c_UriStr(post.additional2) & "&email=" & c_UriStr(post.email)
 
             resp = RestApi_Post(Action, Param, "")
             Dim appresp As Appointment_Post_Resp = Appointment_Post_Resp.FromJson(resp.sContent)
@@ -318,8 +328,8 @@ Public Class Cmd19_eTermin
             ' The PUT query carries no calendarid or calendarname. put.calendarid is only stored
             ' locally and used for the 404 fallback.
             Param = "?id=" & put.id & "&start=" & put.start & "&end=" & put.end & "&notes=" & put.notes &
-                "&street=" & put.street & "&zip=" & put.zip & "&city=" & put.city & "&lastname=" & put.lastname & "&phone=" & put.phone &
-                "&additional1=" & put.additional1 & "&additional2=" & put.additional2 & "&email=" & put.email
+                "&street=" & c_UriStr(put.street) & "&zip=" & c_UriStr(put.zip) & "&city=" & c_UriStr(put.city) & "&lastname=" & c_UriStr(put.lastname) & "&phone=" & c_UriStr(put.phone) &
+                "&additional1=" & c_UriStr(put.additional1) & "&additional2=" & c_UriStr(put.additional2) & "&email=" & c_UriStr(put.email)
 
             resp = RestApi_Put(Action, Param, "")
             Dim appresp As Appointment_Put_Resp = Appointment_Put_Resp.FromJson(resp.sContent)
@@ -904,10 +914,10 @@ Public Class Cmd19_eTermin
                     File_WriteAllText(cEinst.PathTemp & "\etermin_" & sAction & "_get" & sFileZus & "_Resp.json", erg.sContent, False)
                 End If
 
-                ' Every GET overwrites the stored sync token with the SyncToken response header,
-                ' including calendar and appointment GETs, not only appointmentsync.
+                ' Only a GET whose response carries a SyncToken header (appointmentsync) replaces
+                ' the stored sync token.
                 Dim sSynctoken As String = c_str(client.ResponseHeaders.Item("SyncToken"))
-                Tab_Stdrdwerte.SetWert("eTermin_LastSynctoken", sSynctoken)
+                If c_len(sSynctoken) Then Tab_Stdrdwerte.SetWert("eTermin_LastSynctoken", sSynctoken)
 
             End Using
 
