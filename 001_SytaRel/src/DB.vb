@@ -125,7 +125,7 @@ Public Class DB
             End If
 
             If iTop > 0 Then
-                SQL = Replace(SQL, "SELECT", "SELECT TOP " & CStr(iTop), 1, -1, vbTextCompare)
+                SQL = Replace(SQL, "SELECT", "SELECT TOP " & CStr(iTop), 1, 1, vbTextCompare)
             End If
 
             Dim conn As OleDbConnection = getConnOleDB()
