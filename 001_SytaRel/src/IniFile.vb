@@ -51,7 +51,7 @@ Partial Public Class IniFile
         Else
             If Not OnWindows Then Return ProfileWrite(Section, Key, Value)
             Dim result As Integer = WritePrivateProfileString(Section, Key, Value, Path)
-            Return result = 0
+            Return result <> 0
         End If
     End Function
 
@@ -62,7 +62,7 @@ Partial Public Class IniFile
             ' A Nothing value removes the key.
             If Not OnWindows Then Return ProfileWrite(Section, Key, Nothing)
             Dim result As Integer = WritePrivateProfileString(Section, Key, Nothing, Path)
-            Return result = 0
+            Return result <> 0
         End If
     End Function
 
@@ -72,7 +72,7 @@ Partial Public Class IniFile
         Else
             If Not OnWindows Then Return ProfileWrite(Section, Nothing, Nothing)
             Dim result As Integer = DeletePrivateProfileSection(Section, 0, 0, Path)
-            Return result = 0
+            Return result <> 0
         End If
     End Function
 
