@@ -190,6 +190,7 @@ Public Class Mob_AnlagenMesswerteDT
                 row.Item("Messw" & Format(ix, "00")) = mobAnlagenMesswerte.Messw(ix)
             Next
             dt.Rows.Add(row)
+            Erfolg = True
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
@@ -266,18 +267,17 @@ Public Class Mob_AnlagenTypen
 
     End Function
     Public Function GetJObj() As JObject
-        FillOK = False
         Dim jObj As New JObject
         Try
-            jObj.Add("AnlTypeBez", "AnlTypeBez")
+            jObj.Add("AnlTypeBez", AnlTypeBez)
             For ix = 1 To AnlFldCount
                 Dim jName As String = "AnlFld" & Format(ix, "00")
-                Dim jValue As String = "A" & ix
+                Dim jValue As String = AnlFld(ix)
                 jObj.Add(jName, jValue)
             Next
             For ix = 1 To MesswFldCount
                 Dim jName As String = "MesswFld" & Format(ix, "00")
-                Dim jValue As String = "M" & ix
+                Dim jValue As String = MesswFld(ix)
                 jObj.Add(jName, jValue)
             Next
         Catch ex As Exception
