@@ -54,12 +54,13 @@ Public Class Mob_Anlagen
     End Sub
     Public Function FillFromDataSet(ByRef ds As DataSet) As Boolean
         Dim Mydit As String = "Function Mob_Anlagen.FillFromDataSet "
+        FillOK = False
         Try
             ' A missing Anlagen table yields Nothing here, and the resulting exception is caught
             ' below.
             Dim dt As DataTable = ds.Tables("Anlagen")
             ' Each row overwrites the fields, so the object ends up holding the last row; with no
-            ' rows FillOK keeps its previous value.
+            ' rows FillOK stays False.
             For Each row As DataRow In dt.Rows
                 FillOK = FillFromDataRow(row)
             Next
@@ -112,6 +113,7 @@ Public Class Mob_Anlagen
         Return FillOK
     End Function
     Public Function GetJObj() As JObject
+        Dim prevFillOK As Boolean = FillOK
         FillOK = False
         Dim jObj As New JObject
         Try
@@ -130,6 +132,7 @@ Public Class Mob_Anlagen
         Catch ex As Exception
             msgError(ex, "")
         End Try
+        FillOK = prevFillOK
         GetJObj = jObj
     End Function
 
