@@ -59,6 +59,7 @@ Public Class Mob_AnlagenDT
                 row("Anl" & Format(i, "00")) = mobAnlagen.Anl(i)
             Next
             dt.Rows.Add(row)
+            AddRow = True
         Catch ex As Exception
             msgError(ex, "")
         End Try
