@@ -51,6 +51,7 @@ Public Class Mob_AnlagenTypenDT
                 row("MesswFld" & Format(i, "00")) = mobAnlagenTypen.MesswFld(i)
             Next
             dt.Rows.Add(row)
+            AddRow = True
         Catch ex As Exception
             msgError(ex, "")
         End Try
