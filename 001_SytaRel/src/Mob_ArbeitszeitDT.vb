@@ -76,6 +76,7 @@ Public Class Mob_ArbeitszeitDT
             ' The row joins the table only after every column is set, so a failure in any
             ' assignment leaves the table unchanged.
             dt.Rows.Add(row)
+            AddRow = True
         Catch ex As Exception
             msgError(ex, "")
         End Try
