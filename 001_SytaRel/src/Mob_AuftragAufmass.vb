@@ -290,6 +290,7 @@ Public Class Mob_AuftragAufmassDT
             row("WerkzeugNr") = mobAuftragAufmass.WerkzeugNr
 
             dt.Rows.Add(row)
+            FncOK = True
         Catch ex As Exception
             msgError(ex, "")
         End Try
