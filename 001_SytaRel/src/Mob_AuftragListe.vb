@@ -79,6 +79,8 @@ Public Class Mob_AuftragListeDT
             row("Zeile2") = mobAuftragListe.Zeile2
 
             dt.Rows.Add(row)
+
+            FncOK = True
         Catch ex As Exception
             msgError(ex, "")
         End Try
