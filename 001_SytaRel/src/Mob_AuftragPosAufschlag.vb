@@ -122,7 +122,7 @@ Public Class Mob_AuftragPosAufschlag
         Dim row As DataRow
 
         Try
-            dt = ds.Tables("AuftragPosAuftrag")
+            dt = ds.Tables("AuftragPosAufschlag")
 
             For Each row In dt.Rows
                 FillOK = FillFromDataRow(row)
@@ -219,6 +219,7 @@ Public Class Mob_AuftragPosAufschlagDT
             dtr("Aufschlag") = mobAuftragPosAufschlag.Aufschlag
 
             dt.Rows.Add(dtr)
+            b = True
 
         Catch ex As Exception
             msgError(ex, "")
