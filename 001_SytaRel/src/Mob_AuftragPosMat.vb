@@ -298,6 +298,7 @@ Public Class Mob_AuftragPosMatDT
             dtr("EK") = mobAuftragPosMat.EK
 
             dt.Rows.Add(dtr)
+            b = True
 
         Catch ex As Exception
             msgError(ex, "")
