@@ -202,6 +202,7 @@ Public Class Mob_AuftragStatusHisDT
             ' The row joins the table only after every field is set, so a failed assignment leaves
             ' the table unchanged.
             dt.Rows.Add(row)
+            RetVal = True
 
         Catch ex As Exception
             msgError(ex, "")
