@@ -118,6 +118,7 @@ Public Class Mob_AuftragTitelDT
             ' The row is added only after all fields are set, so a failed assignment leaves the
             ' table unchanged.
             dt.Rows.Add(row)
+            RetVal = True
 
         Catch ex As Exception
             msgError(ex, "")
