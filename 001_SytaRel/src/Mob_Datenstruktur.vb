@@ -47,7 +47,7 @@ Public Class Mob_BelegHis
 
 
         Try
-            Dim tb = ds.Tables("DokumentDatei")
+            Dim tb = ds.Tables("BelegHis")
             For Each row As DataRow In tb.Rows
                 ' Each row overwrites every property, so the object ends up holding the last row's
                 ' values. FillOK reflects only that row. On an empty table FillOK is not changed.
@@ -150,6 +150,7 @@ Public Class Mob_BelegHisDT
             aktRow("AuftragTextDurchgef") = mobBelegHis.AuftragTextDurchgef
             aktRow("Notiz") = mobBelegHis.Notiz
             dt.Rows.Add(aktRow)
+            ret = True
 
         Catch ex As Exception
             msgError(ex, "")
@@ -327,6 +328,7 @@ Public Class Mob_DokumentDateiDT
             aktRow("KzImage") = mobDokumentDatei.KzImage
             aktRow("Beschreibung") = mobDokumentDatei.Beschreibung
             dt.Rows.Add(aktRow)
+            ret = True
 
         Catch ex As Exception
             msgError(ex, "")
