@@ -68,7 +68,8 @@ Public MustInherit Class Tab_KdnObjAdressenList_Base
 
             If c_len(sFilter) <> 0 Then SQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
-            Call Fill_MySQL_U(SQL)
+            ret = Fill_MySQL_U(SQL)
+            OK = ret
 
         Catch ex As Exception
             msgError(ex)
@@ -111,7 +112,8 @@ Public MustInherit Class Tab_KdnObjAdressenList_Base
 
             If c_len(sFilter) <> 0 Then SQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
-            Call Fill_Access_U(SQL)
+            ret = Fill_Access_U(SQL)
+            OK = ret
 
         Catch ex As Exception
             msgError(ex)
