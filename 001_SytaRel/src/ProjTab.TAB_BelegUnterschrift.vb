@@ -371,7 +371,7 @@ Public MustInherit Class Tab_BelegUnterschrift_Base
                     ' Only the seven SET values are parameters; the WHERE value is written into
                     ' the SQL text, so the seven ? markers must stay matched to the Add calls in
                     ' order.
-                    Dim sSQL As String = "UPDATE " & Me.TableName & " SET " & " [GUID] = ?, [Belegart] = ?, [BelegNr] = ?, [Bericht] = ?, [DatumZeit] = ?, [DateiName] = ?, [DateiEndung] = ? " & " WHERE GUID = '{" & Replace(Replace(Me.GUID, "\", "\\"), "'", "''") & "}'"
+                    Dim sSQL As String = "UPDATE " & Me.TableName & " SET " & " [GUID] = ?, [Belegart] = ?, [BelegNr] = ?, [Bericht] = ?, [DatumZeit] = ?, [DateiName] = ?, [DateiEndung] = ? " & " WHERE GUID = '" & Replace(Replace(Me.GUID, "\", "\\"), "'", "''") & "'"
 
                     Using cmd As New OleDb.OleDbCommand(sSQL, dbConn)
                         cmd.Parameters.Add("@GUID", OleDb.OleDbType.VarChar).Value = c_left(Me.GUID, 36)
