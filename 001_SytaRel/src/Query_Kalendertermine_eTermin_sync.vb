@@ -494,13 +494,14 @@ Public Class Query_Kalendertermine_eTermin_sync
         Dim bReturn As Boolean = False
         Try
             If ID = 0 Then
-                InsertSync()
+                bReturn = InsertSync()
             Else
                 Dim oSync As New Tab_eTermin_Sync(ID)
                 If oSync.NoMatch Then
-                    InsertSync()
+                    KalID = ID
+                    bReturn = InsertSync()
                 Else
-                    UpdateSync()
+                    bReturn = UpdateSync()
                 End If
             End If
         Catch ex As Exception
