@@ -51,7 +51,8 @@ Public Class Query_Kalendertermine_eTermin_syncList
 
             Dim SQL = SQL_getSelectStr(sFilter:=sFilter, sOrderBy:=sOrderBy)
 
-            fill_mysql_u(SQL)
+            Fill_MySQL = fill_mysql_u(SQL)
+            OK = Fill_MySQL
 
         Catch ex As Exception
             msgError(ex, "")
@@ -136,7 +137,8 @@ Public Class Query_Kalendertermine_eTermin_syncList
 
             Dim SQL = SQL_getSelectStr(sFilter:=sFilter, sOrderBy:=sOrderBy)
 
-            fill_access_u(SQL)
+            Fill_Access = fill_access_u(SQL)
+            OK = Fill_Access
 
         Catch ex As Exception
             msgError(ex, "")
