@@ -39,7 +39,7 @@ Public Class Tab_Anlagen
         Dim PB As String = "Function Tab_Anlagen_Base.ReadByFilter " & sFilter
 
         Try
-            MyBase.ReadByFilter(sFilter, "")
+            MyBase.ReadByFilter(sFilter, sOrderBy)
             Anl_ArrFill()
 
         Catch ex As Exception
