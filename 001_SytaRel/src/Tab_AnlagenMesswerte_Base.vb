@@ -749,7 +749,7 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
                             cmd.Parameters.Add("@Messw58", OleDb.OleDbType.VarChar).Value = c_left(Messw58, 50)
                             cmd.Parameters.Add("@Messw59", OleDb.OleDbType.VarChar).Value = c_left(Messw59, 50)
                             cmd.Parameters.Add("@Messw60", OleDb.OleDbType.VarChar).Value = c_left(Messw60, 50)
-                            cmd.Parameters.Add("@WhereGUID", OleDb.OleDbType.VarChar).Value = "{" & GUID & "}"
+                            cmd.Parameters.Add("@WhereGUID", OleDb.OleDbType.VarChar).Value = GUID
                             Try
                                 conn.Open()
                                 cmd.ExecuteScalar()
