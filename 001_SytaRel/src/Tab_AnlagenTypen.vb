@@ -56,7 +56,7 @@ Public Class Tab_AnlagenTypen
     Overloads Function ReadByFilter(sFilter As String, Optional sOrderBy As String = "") As Boolean
         Dim ProcName As String = "Function Tab_AnlagenTypen.ReadByFilter " & sFilter
         Try
-            MyBase.ReadByFilter(sFilter)
+            MyBase.ReadByFilter(sFilter, sOrderBy)
             ArrFill()
 
         Catch ex As Exception
