@@ -64,7 +64,8 @@ Public MustInherit Class Tab_Arbeitsbericht_ChangedList_Base
             If Len(sOrderBy) Then
                 SQL &= " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(SQL)
+            Fill_MySQL = Fill_MySQL_U(SQL)
+            OK = Fill_MySQL
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -120,7 +121,8 @@ Public MustInherit Class Tab_Arbeitsbericht_ChangedList_Base
             If Len(sOrderBy) Then
                 SQL &= " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(SQL)
+            Fill_Access = Fill_Access_U(SQL)
+            OK = Fill_Access
         Catch ex As Exception
             msgError(ex)
         End Try
