@@ -59,7 +59,8 @@ Public MustInherit Class Tab_ArtSetList_Base
                 SQL &= " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_MySQL_U(SQL)
+            ret = Fill_MySQL_U(SQL)
+            OK = ret
 
         Catch ex As Exception
             msgError(ex, "")
@@ -150,7 +151,8 @@ Public MustInherit Class Tab_ArtSetList_Base
                 SQL &= " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_Access_U(SQL)
+            ret = Fill_Access_U(SQL)
+            OK = ret
 
 
         Catch ex As Exception
