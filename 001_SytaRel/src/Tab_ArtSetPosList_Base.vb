@@ -78,7 +78,8 @@ Public MustInherit Class Tab_ArtSetPosList_Base
             If Len(sOrderBy) Then sSql = sSql & " ORDER BY " & sOrderBy
             '
             '--- Daten laden
-            Fill_MySQL_U(sSql)
+            bRet = Fill_MySQL_U(sSql)
+            OK = bRet
             '
         Catch ex As Exception
             modSonst.msgError(ex)
@@ -193,7 +194,8 @@ Public MustInherit Class Tab_ArtSetPosList_Base
             If Len(sOrderBy) Then sSql = sSql & " ORDER BY " & sOrderBy
             '
             '--- Daten laden
-            Fill_Access_U(sSql)
+            bRet = Fill_Access_U(sSql)
+            OK = bRet
             '
         Catch ex As Exception
             modSonst.msgError(ex)
