@@ -71,7 +71,8 @@ Public MustInherit Class Tab_ArtSetTreeArtSetList_Base
 			If Len(sOrderBy) Then sSQL = sSQL & " ORDER BY " & sOrderBy
 
 
-			Fill_MySQL_U(sSQL)
+			bResult = Fill_MySQL_U(sSQL)
+			Me.OK = bResult
 			
 		Catch ex As Exception
 			Call modSonst.msgError(ex, "")
@@ -127,7 +128,8 @@ Public MustInherit Class Tab_ArtSetTreeArtSetList_Base
 			
 			If Len(sOrderBy) Then sSQL = sSQL & " ORDER BY " & sOrderBy
 
-			Call Fill_Access_U(sSQL)
+			bResult = Fill_Access_U(sSQL)
+			Me.OK = bResult
 
 		Catch ex As Exception
 			Call modSonst.msgError(ex, "")
