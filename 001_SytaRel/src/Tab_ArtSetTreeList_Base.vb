@@ -64,7 +64,8 @@ Public MustInherit Class Tab_ArtSetTreeList_Base
             If Len(sOrderBy) Then
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(sSQL)
+            ret = Fill_MySQL_U(sSQL)
+            OK = ret
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -118,7 +119,8 @@ Public MustInherit Class Tab_ArtSetTreeList_Base
             If Len(sOrderBy) Then
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(sSQL)
+            ret = Fill_Access_U(sSQL)
+            OK = ret
         Catch ex As Exception
             msgError(ex, "")
         End Try
