@@ -130,7 +130,7 @@ Public Class Tab_Auftrag
             Dim Auftrag As New Tab_Auftrag(Belegart, Nr)
             If Not Auftrag.NoMatch Then
                 Auftrag.Status = Status
-                Auftrag.Update()
+                If Auftrag.Update() Then Nr_Upd = Auftrag.Nr
             End If
         Catch ex As Exception
             msgError(ex, "")
