@@ -81,7 +81,8 @@ Public MustInherit Class Tab_AuftragLagerBuchungList_Base
 
             End If
 
-            Fill_MySQL_U(SQL)
+            Result = Fill_MySQL_U(SQL)
+            OK = Result
 
         Catch ex As Exception
             msgError(ex, "")
@@ -165,7 +166,8 @@ Public MustInherit Class Tab_AuftragLagerBuchungList_Base
 
             End If
 
-            Fill_Access_U(SQL)
+            Result = Fill_Access_U(SQL)
+            OK = Result
 
         Catch ex As Exception
             msgError(ex, "")
