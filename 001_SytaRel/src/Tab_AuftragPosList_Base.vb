@@ -77,6 +77,7 @@ Public MustInherit Class Tab_AuftragPosList_Base
             If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
 
             b = Fill_MySQL_U(SQL)
+            Me.OK = b
 
         Catch ex As Exception
             Call msgError(ex)
@@ -188,6 +189,7 @@ Public MustInherit Class Tab_AuftragPosList_Base
             If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
 
             b = Fill_Access_U(SQL)
+            Me.OK = b
 
         Catch ex As Exception
             Call msgError(ex)
