@@ -83,7 +83,8 @@ Public MustInherit Class Tab_AuftragPos_DeletedList_Base
             If Len(sOrderBy) Then
                 SQL &= " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(SQL)
+            Read = Fill_MySQL_U(SQL)
+            OK = Read
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -135,7 +136,8 @@ Public MustInherit Class Tab_AuftragPos_DeletedList_Base
             If Len(sOrderBy) Then
                 SQL &= " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(SQL)
+            Read = Fill_Access_U(SQL)
+            OK = Read
         Catch ex As Exception
             msgError(ex, "")
         End Try
