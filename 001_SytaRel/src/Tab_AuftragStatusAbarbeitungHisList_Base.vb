@@ -76,7 +76,8 @@ Public MustInherit Class Tab_AuftragStatusAbarbeitungHisList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Me.Fill_MySQL_U(SQL)
+            bOK = Me.Fill_MySQL_U(SQL)
+            Me.OK = bOK
 
 
         Catch ex As Exception
@@ -133,7 +134,8 @@ Public MustInherit Class Tab_AuftragStatusAbarbeitungHisList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Me.Fill_Access_U(SQL)
+            bOK = Me.Fill_Access_U(SQL)
+            Me.OK = bOK
 
         Catch ex As Exception
             modSonst.msgError(ex, "")
