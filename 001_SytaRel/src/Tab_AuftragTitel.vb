@@ -30,7 +30,7 @@ Public Class Tab_AuftragTitel
                 retval = xAuftrag.GetCount_Access(BelegNr)
             End If
         Catch ex As Exception
-
+            msgError(ex, "")
         End Try
         Return retval
     End Function
@@ -190,6 +190,7 @@ Public Class Tab_AuftragTitel
                 bRetVorhanden = True
             End If
         Catch ex As Exception
+            msgError(ex, "")
         End Try
         Return retval
     End Function
