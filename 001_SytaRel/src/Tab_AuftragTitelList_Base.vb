@@ -72,7 +72,8 @@ Public MustInherit Class Tab_AuftragTitelList_Base
             If Len(sOrderBy) Then
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(SQL)
+            RetVal = Fill_MySQL_U(SQL)
+            OK = RetVal
 
         Catch Excep As Exception
             msgError(Excep, "")
@@ -132,7 +133,8 @@ Public MustInherit Class Tab_AuftragTitelList_Base
             If Len(sOrderBy) Then
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(SQL)
+            RetVal = Fill_Access_U(SQL)
+            OK = RetVal
 
         Catch Excep As Exception
             msgError(Excep, "")
