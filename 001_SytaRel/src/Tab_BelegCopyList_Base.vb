@@ -69,6 +69,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
             rc = Fill_MySQL_U(SQL)
+            OK = rc
 
         Catch ex As Exception
             msgError(ex, "")
@@ -127,6 +128,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
             rc = Fill_Access_U(SQL)
+            OK = rc
 
         Catch ex As Exception
             msgError(ex, "")
