@@ -33,6 +33,7 @@ Public Class Tab_BelegNr : Inherits Tab_BelegNr_Base
             End While
             rc = nNr
         Catch ex As Exception
+            Throw
         End Try
         Return rc
     End Function
