@@ -74,7 +74,8 @@ Public MustInherit Class Tab_BelegNrList_Base
                 SQL &= " ORDER BY " & sOrderBy
             End If
 
-            Fill_MySQL_U(SQL)
+            ret = Fill_MySQL_U(SQL)
+            OK = ret
 
         Catch ex As Exception
             msgError(ex, "")
@@ -132,7 +133,8 @@ Public MustInherit Class Tab_BelegNrList_Base
                 SQL &= " ORDER BY " & sOrderBy
             End If
 
-            Fill_Access_U(SQL)
+            ret = Fill_Access_U(SQL)
+            OK = ret
 
         Catch ex As Exception
             msgError(ex, "")
