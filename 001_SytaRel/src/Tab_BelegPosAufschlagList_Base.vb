@@ -63,6 +63,7 @@ Public MustInherit Class Tab_BelegPosAufschlagList_Base
       End If
 
       Fill_MySQL = Fill_MySQL_U(sSQL)
+      OK = Fill_MySQL
     Catch ex As Exception
       msgError(ex, "")
     End Try
@@ -111,6 +112,7 @@ Public MustInherit Class Tab_BelegPosAufschlagList_Base
       End If
 
       Fill_Access = Fill_Access_U(sSQL)
+      OK = Fill_Access
     Catch ex As Exception
       msgError(ex, "")
     End Try
