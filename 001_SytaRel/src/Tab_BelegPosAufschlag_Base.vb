@@ -8,6 +8,8 @@ Public MustInherit Class Tab_BelegPosAufschlag_Base
   Public Property DBGrp As String = "MATERIAL"
   Public Property TableName As String = "BelegPosAufschlag"
   Public Property NoMatch As Boolean = False
+  ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+  Private bExactKey As Boolean = False
 
   Public Property Nr As String = ""
   Public Property Text As String = ""
@@ -26,7 +28,9 @@ Public MustInherit Class Tab_BelegPosAufschlag_Base
 
       Dim strFilter As String
       strFilter = "Nr = '" & SqlText(Nr) & "'"
+      bExactKey = True
       ReadByFilter(strFilter)
+      bExactKey = False
     Catch ex As Exception
       msgError(ex, "")
     End Try
@@ -46,7 +50,9 @@ Public MustInherit Class Tab_BelegPosAufschlag_Base
 
       Dim strFilter As String
       strFilter = "Nr = '" & SqlText(Nr) & "'"
+      bExactKey = True
       ReadByFilter(strFilter)
+      bExactKey = False
     Catch ex As Exception
       msgError(ex, "")
     End Try
@@ -83,7 +89,7 @@ Public MustInherit Class Tab_BelegPosAufschlag_Base
         Dim sql As String = "SELECT * FROM " & TableName
 
         If Len(sFilter) Then
-          sFilter = Replace(sFilter, "*", "%")
+          If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
           sql = sql & " WHERE " & sFilter
         End If
         If Len(sOrderBy) Then
@@ -131,7 +137,7 @@ Public MustInherit Class Tab_BelegPosAufschlag_Base
         Dim sql As String = "SELECT * FROM " & TableName
 
         If Len(sFilter) Then
-          sFilter = Replace(sFilter, "*", "%")
+          If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
           sql = sql & " WHERE " & sFilter
         End If
         If Len(sOrderBy) Then
