@@ -62,6 +62,7 @@ Public MustInherit Class Tab_BelegUnterschriftList_Base
             End If
             '==
             FunkReturn = Fill_MySQL_U(SQL)
+            Me.OK = FunkReturn
         Catch ex As Exception
             msgError(ex) : Return False
         End Try
@@ -125,6 +126,7 @@ Public MustInherit Class Tab_BelegUnterschriftList_Base
             End If
             '==
             FunkReturn = Fill_Access_U(SQL)
+            Me.OK = FunkReturn
         Catch ex As Exception
             msgError(ex) : Return False
         End Try
