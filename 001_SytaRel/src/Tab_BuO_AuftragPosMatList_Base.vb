@@ -49,7 +49,8 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
             Dim sSQL As String = "SELECT `iD`, `Nr`, `SchadenLfdNr`, `IdentNr`, `Text`, `TextSpeicher`, `PosArt`, `EKMat`, `PosEKMat`, `ME`, `PE`, `VPE`, `Menge`, `MitarbNr`, `NUMatchcode`, `posGUID`  FROM BuO_AuftragPosMat "
             If c_len(sFilter) Then sSQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then sSQL &= " ORDER BY " & sOrderBy
-            Call Fill_MySQL_U(sSQL)
+            Fill_MySQL = Fill_MySQL_U(sSQL)
+            OK = Fill_MySQL
         Catch ex As Exception
             Call msgError(ex)
         End Try
@@ -102,7 +103,8 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
             Dim sSQL As String = "SELECT [iD], [Nr], [SchadenLfdNr], [IdentNr], [Text], [TextSpeicher], [PosArt], [EKMat], [PosEKMat], [ME], [PE], [VPE], [Menge], [MitarbNr], [NUMatchcode], [posGUID]  FROM BuO_AuftragPosMat "
             If c_len(sFilter) Then sSQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then sSQL &= " ORDER BY " & sOrderBy
-            Call Fill_Access_U(sSQL)
+            Fill_Access = Fill_Access_U(sSQL)
+            OK = Fill_Access
         Catch ex As Exception
             Call msgError(ex)
         End Try
