@@ -373,7 +373,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMat_Base
                     Exit Try
                 End If
                 Dim SQL As String = "UPDATE " & TableName &
-                    " SET  [Nr] = ?, [SchadenLfdNr] = ?, [IdentNr] = ?, [Text] = ?, [TextSpeicher] = ?, [PosArt] = ?, [EKMat] = ?, [PosEKMat] = ?, [ME] = ?, [VPE] = ?, [Menge] = ?, [MitarbNr] = ?, [NUMatchcode] = ? " &
+                    " SET  [Nr] = ?, [SchadenLfdNr] = ?, [IdentNr] = ?, [Text] = ?, [TextSpeicher] = ?, [PosArt] = ?, [EKMat] = ?, [PosEKMat] = ?, [ME] = ?, [PE] = ?, [VPE] = ?, [Menge] = ?, [MitarbNr] = ?, [NUMatchcode] = ? " &
                     " WHERE iD = " & iD
 
                 Using CMD As OleDbCommand = New OleDbCommand(SQL, conn)
@@ -387,6 +387,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMat_Base
                     CMD.Parameters.Add("@EKMat", OleDbType.Double).Value = Me.EKMat
                     CMD.Parameters.Add("@PosEKMat", OleDbType.Double).Value = Me.PosEKMat
                     CMD.Parameters.Add("@pME", OleDbType.VarChar).Value = c_left(Me.pME, 4)
+                    CMD.Parameters.Add("@PE", OleDbType.Integer).Value = Me.PE
                     CMD.Parameters.Add("@VPE", OleDbType.Double).Value = Me.VPE
                     CMD.Parameters.Add("@Menge", OleDbType.Double).Value = Me.Menge
                     CMD.Parameters.Add("@MitarbNr", OleDbType.Integer).Value = Me.MitarbNr
@@ -425,7 +426,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMat_Base
                     Exit Try
                 End If
                 Dim SQL As String = "UPDATE " & TableName &
-                    " SET  `Nr`=@Nr, `SchadenLfdNr`=@SchadenLfdNr, `IdentNr`=@IdentNr, `Text`=@Text, `TextSpeicher`=@TextSpeicher, `PosArt`=@PosArt, `EKMat`=@EKMat, `PosEKMat`=@PosEKMat, `ME`=@pME, `VPE`=@VPE, `Menge`=@Menge, `MitarbNr`=@MitarbNr, `NUMatchcode`=@NUMatchcode " &
+                    " SET  `Nr`=@Nr, `SchadenLfdNr`=@SchadenLfdNr, `IdentNr`=@IdentNr, `Text`=@Text, `TextSpeicher`=@TextSpeicher, `PosArt`=@PosArt, `EKMat`=@EKMat, `PosEKMat`=@PosEKMat, `ME`=@pME, `PE`=@PE, `VPE`=@VPE, `Menge`=@Menge, `MitarbNr`=@MitarbNr, `NUMatchcode`=@NUMatchcode " &
                     " WHERE iD = " & iD
 
                 Using CMD As MySqlCommand = New MySqlCommand(SQL, conn)
@@ -439,6 +440,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMat_Base
                     CMD.Parameters.AddWithValue("@EKMat", Me.EKMat)
                     CMD.Parameters.AddWithValue("@PosEKMat", Me.PosEKMat)
                     CMD.Parameters.AddWithValue("@pME", c_left(Me.pME, 4))
+                    CMD.Parameters.AddWithValue("@PE", Me.PE)
                     CMD.Parameters.AddWithValue("@VPE", Me.VPE)
                     CMD.Parameters.AddWithValue("@Menge", Me.Menge)
                     CMD.Parameters.AddWithValue("@MitarbNr", Me.MitarbNr)
