@@ -290,7 +290,7 @@ Public MustInherit Class Tab_BuO_AuftragPos_Base
             Dim conn As OleDb.OleDbConnection = dbAuftrag.getConnOleDB
             If Not IsNothing(conn) Then
                 Using (conn)
-                    Dim sSQL As String = "UPDATE " & TableName & " SET  [Nr] = ?, [PosNrInt] = ?, [PosNr] = ?, [IdentNr] = ?, [Text] = ?, [TextSpeicher] = ?, [VK] = ?, [PosVK] = ?, [ME] = ?, [VPE] = ?, [Menge] = ?, [PosAufschlag] = ?  WHERE PosiD = " & Me.PosiD
+                    Dim sSQL As String = "UPDATE " & TableName & " SET  [Nr] = ?, [PosNrInt] = ?, [PosNr] = ?, [IdentNr] = ?, [Text] = ?, [TextSpeicher] = ?, [VK] = ?, [PosVK] = ?, [ME] = ?, [PE] = ?, [VPE] = ?, [Menge] = ?, [PosAufschlag] = ?  WHERE PosiD = " & Me.PosiD
                     Using cmd As OleDb.OleDbCommand = New OleDb.OleDbCommand(sSQL, conn)
                         cmd.Parameters.Add("@Nr", OleDb.OleDbType.Integer).Value = Me.Nr
                         cmd.Parameters.Add("@PosNrInt", OleDb.OleDbType.Integer).Value = Me.PosNrInt
@@ -301,6 +301,7 @@ Public MustInherit Class Tab_BuO_AuftragPos_Base
                         cmd.Parameters.Add("@VK", OleDb.OleDbType.Double).Value = Me.VK
                         cmd.Parameters.Add("@PosVK", OleDb.OleDbType.Double).Value = Me.PosVK
                         cmd.Parameters.Add("@pME", OleDb.OleDbType.VarChar).Value = c_left(Me.pME, 4)
+                        cmd.Parameters.Add("@PE", OleDb.OleDbType.Integer).Value = Me.PE
                         cmd.Parameters.Add("@VPE", OleDb.OleDbType.Double).Value = Me.VPE
                         cmd.Parameters.Add("@Menge", OleDb.OleDbType.Double).Value = Me.Menge
                         cmd.Parameters.Add("@PosAufschlag", OleDb.OleDbType.Double).Value = Me.PosAufschlag
@@ -330,7 +331,7 @@ Public MustInherit Class Tab_BuO_AuftragPos_Base
             Dim conn As MySqlConnection = dbAuftrag.getConnMySQL
             If Not IsNothing(conn) Then
                 Using (conn)
-                    Dim sSQL As String = "UPDATE " & TableName & " SET  `Nr`=@Nr, `PosNrInt`=@PosNrInt, `PosNr`=@PosNr, `IdentNr`=@IdentNr, `Text`=@Text, `TextSpeicher`=@TextSpeicher, `VK`=@VK, `PosVK`=@PosVK, `ME`=@pME, `VPE`=@VPE, `Menge`=@Menge, `PosAufschlag`=@PosAufschlag  WHERE PosiD = " & Me.PosiD
+                    Dim sSQL As String = "UPDATE " & TableName & " SET  `Nr`=@Nr, `PosNrInt`=@PosNrInt, `PosNr`=@PosNr, `IdentNr`=@IdentNr, `Text`=@Text, `TextSpeicher`=@TextSpeicher, `VK`=@VK, `PosVK`=@PosVK, `ME`=@pME, `PE`=@PE, `VPE`=@VPE, `Menge`=@Menge, `PosAufschlag`=@PosAufschlag  WHERE PosiD = " & Me.PosiD
                     Using cmd As MySqlCommand = New MySqlCommand(sSQL, conn)
                         cmd.Parameters.AddWithValue("@Nr", Me.Nr)
                         cmd.Parameters.AddWithValue("@PosNrInt", Me.PosNrInt)
@@ -341,6 +342,7 @@ Public MustInherit Class Tab_BuO_AuftragPos_Base
                         cmd.Parameters.AddWithValue("@VK", Me.VK)
                         cmd.Parameters.AddWithValue("@PosVK", Me.PosVK)
                         cmd.Parameters.AddWithValue("@pME", c_left(Me.pME, 4))
+                        cmd.Parameters.AddWithValue("@PE", Me.PE)
                         cmd.Parameters.AddWithValue("@VPE", Me.VPE)
                         cmd.Parameters.AddWithValue("@Menge", Me.Menge)
                         cmd.Parameters.AddWithValue("@PosAufschlag", Me.PosAufschlag)
