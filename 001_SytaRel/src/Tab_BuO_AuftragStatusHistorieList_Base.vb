@@ -60,6 +60,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorieList_Base
             If c_len(sFilter) <> 0 Then sSQL = sSQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then sSQL = sSQL & " ORDER BY " & sOrderBy
             bRet = Fill_MySQL_U(sSQL)
+            OK = bRet
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -117,6 +118,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorieList_Base
             If c_len(sFilter) <> 0 Then sSQL = sSQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then sSQL = sSQL & " ORDER BY " & sOrderBy
             bRet = Fill_Access_U(sSQL)
+            OK = bRet
         Catch ex As Exception
             msgError(ex)
         End Try
