@@ -58,6 +58,7 @@ Public Class Tab_DienstPpt
             End If
 
         Catch ex As Exception
+            msgError(ex)
             Exit Function
         End Try
 
