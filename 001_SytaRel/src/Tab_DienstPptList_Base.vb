@@ -69,7 +69,8 @@ Public MustInherit Class Tab_DienstPptList_Base
             If Len(sOrderBy) <> 0 Then
                 SQL = SQL + " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(SQL)
+            Fill_MySQL = Fill_MySQL_U(SQL)
+            OK = Fill_MySQL
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -127,7 +128,8 @@ Public MustInherit Class Tab_DienstPptList_Base
             If Len(sOrderBy) <> 0 Then
                 SQL = SQL + " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(SQL)
+            Fill_Access = Fill_Access_U(SQL)
+            OK = Fill_Access
         Catch ex As Exception
             msgError(ex)
         End Try
