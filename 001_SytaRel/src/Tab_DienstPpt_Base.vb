@@ -20,6 +20,9 @@ Public MustInherit Class Tab_DienstPpt_Base
     Public Property Wert As String = ""
     Public Property Grp As String = ""
 
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
+
     Public Sub New()
         DB_Check_Init(DBGrp)
 
@@ -42,7 +45,9 @@ Public MustInherit Class Tab_DienstPpt_Base
             ' Single quotes are doubled so the key stays one SQL literal, e.g. it's becomes
             ' Feld = 'it''s'.
             sFilter = "Feld = '" & Replace(Feld, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex)
             Exit Sub
@@ -60,7 +65,9 @@ Public MustInherit Class Tab_DienstPpt_Base
             Feld = _Feld
 
             sFilter = "Feld = '" & Replace(Feld, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex)
@@ -111,8 +118,8 @@ Public MustInherit Class Tab_DienstPpt_Base
                     If Len(sFilter) <> 0 Then
                         ' Every * becomes %, the wildcard OLE DB expects in LIKE, e.g. Feld
                         ' LIKE 'Mail*' becomes Feld LIKE 'Mail%'. A literal * inside a value
-                        ' is rewritten as well.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        ' is rewritten as well, except when New or Read looks up a key.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
@@ -165,7 +172,7 @@ Public MustInherit Class Tab_DienstPpt_Base
                     If Len(sFilter) <> 0 Then
                         ' Same * to % rewrite as the OLE DB path, so one filter string works
                         ' on both databases.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
