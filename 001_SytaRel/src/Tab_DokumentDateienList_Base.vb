@@ -81,7 +81,8 @@ Public MustInherit Class Tab_DokumentDateienList_Base
             If Len(sOrderBy) Then
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
-            Call Fill_MySQL_U(sSQL)
+            bRc = Fill_MySQL_U(sSQL)
+            OK = bRc
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
@@ -173,7 +174,8 @@ Public MustInherit Class Tab_DokumentDateienList_Base
             If Len(sOrderBy) Then
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
-            Call Fill_Access_U(sSQL)
+            bRc = Fill_Access_U(sSQL)
+            OK = bRc
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
