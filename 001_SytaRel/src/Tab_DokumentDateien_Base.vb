@@ -23,6 +23,9 @@ Public MustInherit Class Tab_DokumentDateien_Base
     ''' </summary>
     Public Property NoMatch As Boolean = False              'false bei GET mit Daten
 
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
+
     Public Property DateiNr As String = ""
     Public Property DateiBez As String = ""
     Public Property Grp As String = ""
@@ -71,7 +74,9 @@ Public MustInherit Class Tab_DokumentDateien_Base
             ' The key is escaped so a quote in DateiNr cannot end the literal early. For example,
             ' A'1 gives DateiNr = 'A''1'.
             strFilter = "DateiNr = '" & SqlWert(DateiNr) & "'"
+            bExactKey = True
             ReadByFilter(strFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex)
@@ -107,7 +112,9 @@ Public MustInherit Class Tab_DokumentDateien_Base
             DateiNr = _DateiNr
 
             strFilter = "DateiNr = '" & SqlWert(DateiNr) & "'"
+            bExactKey = True
             ReadByFilter(strFilter)
+            bExactKey = False
             
         Catch ex As Exception
             msgError(ex)
@@ -168,10 +175,10 @@ Public MustInherit Class Tab_DokumentDateien_Base
                 SQL = "SELECT * FROM " & TableName
 
                 If (Len(sFilter) <> 0) Then
-                    ' Every * in the filter becomes %, including any inside quoted values, so
-                    ' callers can write * as the LIKE wildcard for either database. For example,
-                    ' "DateiName LIKE 'Plan*'" becomes "DateiName LIKE 'Plan%'".
-                    sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
+                    ' Except during Read and New, every * in the filter becomes %, including any
+                    ' inside quoted values, so callers can write * as the LIKE wildcard for either
+                    ' database. For example, "DateiName LIKE 'Plan*'" becomes "DateiName LIKE 'Plan%'".
+                    If (Not bExactKey) Then sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
                     SQL = SQL & " WHERE " & sFilter
                 End If
 
@@ -253,7 +260,7 @@ Public MustInherit Class Tab_DokumentDateien_Base
                 SQL = "SELECT * FROM " & TableName
 
                 If (Len(sFilter) <> 0) Then
-                    sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
+                    If (Not bExactKey) Then sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
                     SQL = SQL & " WHERE " & sFilter
                 End If
 
