@@ -67,7 +67,8 @@ Public MustInherit Class Tab_FormelnList_Base
             Dim SQL As String = "SELECT `ID`, `Formelname`, `Formel`, `NameA`, `NameB`, `NameC`, `NameD`, `Nachkommastellen`, `EPMulti`, `NKA`, `NKB`, `NKC`, `NKD`, `LenA`, `LenB`, `LenC`, `LenD`  FROM Formeln "
             If (c_len(sFilter) <> 0) Then SQL = SQL & " WHERE " & sFilter
             If (Len(sOrderBy) <> 0) Then SQL = SQL & " ORDER BY " & sOrderBy
-            Fill_MySQL_U(SQL)
+            Fill_MySQL = Fill_MySQL_U(SQL)
+            OK = Fill_MySQL
 
         Catch ex As Exception
             msgError(ex)
@@ -124,7 +125,8 @@ Public MustInherit Class Tab_FormelnList_Base
             Dim SQL As String = "SELECT [ID], [Formelname], [Formel], [NameA], [NameB], [NameC], [NameD], [Nachkommastellen], [EPMulti], [NKA], [NKB], [NKC], [NKD], [LenA], [LenB], [LenC], [LenD]  FROM Formeln "
             If (c_len(sFilter) <> 0) Then SQL = SQL & " WHERE " & sFilter
             If (Len(sOrderBy) <> 0) Then SQL = SQL & " ORDER BY " & sOrderBy
-            Fill_Access_U(SQL)
+            Fill_Access = Fill_Access_U(SQL)
+            OK = Fill_Access
 
         Catch ex As Exception
             msgError(ex)
