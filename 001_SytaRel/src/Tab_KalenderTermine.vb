@@ -25,9 +25,10 @@ Public Class Tab_KalenderTermine
     Public Function Delete() As Boolean
         Dim bRet As Boolean = False
         Try
-            DeleteU()
-            Update()
-            bRet = True
+            If DeleteU() Then
+                Update()
+                bRet = True
+            End If
         Catch ex As Exception
 
         End Try
@@ -40,7 +41,7 @@ Public Class Tab_KalenderTermine
     Public Function DeleteU() As Boolean
         Dim bRet As Boolean = False
         Try
-            Dim Msg As String = "Gelöscht " & Format(Date.Now, "dd.MM.yyyy hh:mm:ss") & " von Google Sync"
+            Dim Msg As String = "Gelöscht " & Format(Date.Now, "dd.MM.yyyy HH:mm:ss") & " von Google Sync"
             Beschreibung = Msg & vbCrLf & vbCrLf & Beschreibung
             Belegart = ""
             MeldeDatumZeit = getDBNullDate()
