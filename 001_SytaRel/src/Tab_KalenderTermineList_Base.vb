@@ -61,7 +61,8 @@ Public MustInherit Class Tab_KalenderTermineList_Base
             ' An empty filter reads the whole table.
             If c_len(sFilter) Then SQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
-            Fill_MySQL_U(SQL)
+            bRet = Fill_MySQL_U(SQL)
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
@@ -141,7 +142,8 @@ Public MustInherit Class Tab_KalenderTermineList_Base
                       " FROM KalenderTermine "
             If c_len(sFilter) Then SQL &= " WHERE " & sFilter
             If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
-            Fill_Access_U(SQL)
+            bRet = Fill_Access_U(SQL)
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
