@@ -79,7 +79,8 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_MySQL_U(SQL)
+            Fill_MySQL = Fill_MySQL_U(SQL)
+            OK = Fill_MySQL
 
         Catch ex As Exception
             msgError(ex, "")
@@ -140,7 +141,8 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_Access_U(SQL)
+            Fill_Access = Fill_Access_U(SQL)
+            OK = Fill_Access
 
         Catch ex As Exception
             msgError(ex, "")
