@@ -82,6 +82,7 @@ Public MustInherit Class Tab_KdnList_Base
 			If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
 			result = Fill_MySQL_U(SQL)
+			Me.OK = result
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -153,6 +154,7 @@ Public MustInherit Class Tab_KdnList_Base
 			If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
 			result = Fill_Access_U(SQL)
+			Me.OK = result
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
