@@ -45,6 +45,7 @@ Public MustInherit Class Tab_KdnObjList_Base
             If c_len(sFilter) <> 0 Then SQL += " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then SQL += " ORDER BY " & sOrderBy
             bDone = Fill_MySQL_U(SQL)
+            OK = bDone
             '---------------------------------------------------
         Catch vbEx As Exception : msgError(vbEx, "")
         End Try
@@ -104,6 +105,7 @@ Public MustInherit Class Tab_KdnObjList_Base
             If c_len(sFilter) <> 0 Then SQL += " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then SQL += " ORDER BY " & sOrderBy
             bDone = Fill_Access_U(SQL)
+            OK = bDone
             '---------------------------------------------------
         Catch vbEx As Exception : msgError(vbEx, "")
         End Try
