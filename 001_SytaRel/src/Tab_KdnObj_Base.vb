@@ -379,7 +379,7 @@ Public MustInherit Class Tab_KdnObj_Base
             Dim connection As OleDb.OleDbConnection = dbAdressen.getConnOleDB
             If Not IsNothing(connection) Then
                 Using connection
-                    Dim sSQL As String = "UPDATE " & Me.TableName & " SET  [KundenNr] = ?, [GUID] = ?, [Objekt] = ?, [ObjAnrede] = ?, [ObjBriefanrede] = ?, [ObjMatchcode] = ?, [ObjAnsprechpartner] = ?, [ObjName1] = ?, [ObjName2] = ?, [ObjName3] = ?, [ObjStraße] = ?, [ObjS-PLZ] = ?, [ObjS-Ort] = ?, [ObjTel1] = ?, [ObjTel2] = ?, [ObjTel3] = ?, [ObjTel4] = ?, [ObjBemerkungen] = ?, [ObjHinweis] = ?, [ObjLaengengrad] = ?, [ObjBreitengrad] = ? "
+                    Dim sSQL As String = "UPDATE " & Me.TableName & " SET  [KundenNr] = ?, [GUID] = ?, [Objekt] = ?, [ObjAnrede] = ?, [ObjBriefanrede] = ?, [ObjMatchcode] = ?, [ObjAnsprechpartner] = ?, [ObjName1] = ?, [ObjName2] = ?, [ObjName3] = ?, [ObjStraße] = ?, [ObjS-PLZ] = ?, [ObjS-Ort] = ?, [ObjTel1] = ?, [ObjTel2] = ?, [ObjTel3] = ?, [ObjTel4] = ?, [ObjFax] = ?, [Objwww] = ?, [ObjBemerkungen] = ?, [ObjHinweis] = ?, [ObjLaengengrad] = ?, [ObjBreitengrad] = ? "
                     sSQL &= " WHERE ObjID = " & Me.ObjID
 
                     Using command As New OleDb.OleDbCommand(sSQL, connection)
@@ -400,6 +400,8 @@ Public MustInherit Class Tab_KdnObj_Base
                         command.Parameters.Add("@ObjTel2", OleDb.OleDbType.VarChar).Value = c_left(Me.ObjTel2, 50)
                         command.Parameters.Add("@ObjTel3", OleDb.OleDbType.VarChar).Value = c_left(Me.ObjTel3, 50)
                         command.Parameters.Add("@ObjTel4", OleDb.OleDbType.VarChar).Value = c_left(Me.ObjTel4, 50)
+                        command.Parameters.Add("@ObjFax", OleDb.OleDbType.VarChar).Value = c_left(Me.ObjFax, 50)
+                        command.Parameters.Add("@Objwww", OleDb.OleDbType.VarChar).Value = Me.Objwww
                         command.Parameters.Add("@ObjBemerkungen", OleDb.OleDbType.VarChar).Value = Me.ObjBemerkungen
                         command.Parameters.Add("@ObjHinweis", OleDb.OleDbType.VarChar).Value = Me.ObjHinweis
                         command.Parameters.Add("@ObjLaengengrad", OleDb.OleDbType.VarChar).Value = c_left(Me.ObjLaengengrad, 32)
@@ -437,7 +439,7 @@ Public MustInherit Class Tab_KdnObj_Base
             Dim connection As MySql.Data.MySqlClient.MySqlConnection = dbAdressen.getConnMySQL
             If Not IsNothing(connection) Then
                 Using connection
-                    Dim sSQL As String = "UPDATE " & Me.TableName & " SET  `KundenNr`=@KundenNr, `GUID`=@GUID, `Objekt`=@Objekt, `ObjAnrede`=@ObjAnrede, `ObjBriefanrede`=@ObjBriefanrede, `ObjMatchcode`=@ObjMatchcode, `ObjAnsprechpartner`=@ObjAnsprechpartner, `ObjName1`=@ObjName1, `ObjName2`=@ObjName2, `ObjName3`=@ObjName3, `ObjStraße`=@ObjStrasse, `ObjS-PLZ`=@ObjSPLZ, `ObjS-Ort`=@ObjSOrt, `ObjTel1`=@ObjTel1, `ObjTel2`=@ObjTel2, `ObjTel3`=@ObjTel3, `ObjTel4`=@ObjTel4, `ObjBemerkungen`=@ObjBemerkungen, `ObjHinweis`=@ObjHinweis, `ObjLaengengrad`=@ObjLaengengrad, `ObjBreitengrad`=@ObjBreitengrad "
+                    Dim sSQL As String = "UPDATE " & Me.TableName & " SET  `KundenNr`=@KundenNr, `GUID`=@GUID, `Objekt`=@Objekt, `ObjAnrede`=@ObjAnrede, `ObjBriefanrede`=@ObjBriefanrede, `ObjMatchcode`=@ObjMatchcode, `ObjAnsprechpartner`=@ObjAnsprechpartner, `ObjName1`=@ObjName1, `ObjName2`=@ObjName2, `ObjName3`=@ObjName3, `ObjStraße`=@ObjStrasse, `ObjS-PLZ`=@ObjSPLZ, `ObjS-Ort`=@ObjSOrt, `ObjTel1`=@ObjTel1, `ObjTel2`=@ObjTel2, `ObjTel3`=@ObjTel3, `ObjTel4`=@ObjTel4, `ObjFax`=@ObjFax, `Objwww`=@Objwww, `ObjBemerkungen`=@ObjBemerkungen, `ObjHinweis`=@ObjHinweis, `ObjLaengengrad`=@ObjLaengengrad, `ObjBreitengrad`=@ObjBreitengrad "
                     sSQL &= " WHERE ObjID = " & Me.ObjID
 
                     Using command As New MySql.Data.MySqlClient.MySqlCommand(sSQL, connection)
@@ -458,6 +460,8 @@ Public MustInherit Class Tab_KdnObj_Base
                         command.Parameters.AddWithValue("@ObjTel2", c_left(Me.ObjTel2, 50))
                         command.Parameters.AddWithValue("@ObjTel3", c_left(Me.ObjTel3, 50))
                         command.Parameters.AddWithValue("@ObjTel4", c_left(Me.ObjTel4, 50))
+                        command.Parameters.AddWithValue("@ObjFax", c_left(Me.ObjFax, 50))
+                        command.Parameters.AddWithValue("@Objwww", Me.Objwww)
                         command.Parameters.AddWithValue("@ObjBemerkungen", Me.ObjBemerkungen)
                         command.Parameters.AddWithValue("@ObjHinweis", Me.ObjHinweis)
                         command.Parameters.AddWithValue("@ObjLaengengrad", c_left(Me.ObjLaengengrad, 32))
