@@ -66,6 +66,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
             If Len(sOrderBy) <> 0 Then SQL += " ORDER BY " & sOrderBy
 
             Fill_MySQL = Fill_MySQL_U(SQL)
+            Me.OK = Fill_MySQL
 
         Catch ex As Exception
             Call msgError(ex, "")
@@ -119,6 +120,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
             If Len(sOrderBy) <> 0 Then SQL += " ORDER BY " & sOrderBy
 
             Fill_Access = Fill_Access_U(SQL)
+            Me.OK = Fill_Access
 
         Catch ex As Exception
             Call msgError(ex, "")
