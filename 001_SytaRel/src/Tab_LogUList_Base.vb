@@ -60,7 +60,8 @@ Public MustInherit Class Tab_LogUList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_MySQL_U(SQL)
+            b = Fill_MySQL_U(SQL)
+            Me.OK = b
 
         Catch ex As Exception
             Call msgError(ex, "")
@@ -119,7 +120,8 @@ Public MustInherit Class Tab_LogUList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_Access_U(SQL)
+            b = Fill_Access_U(SQL)
+            Me.OK = b
 
         Catch ex As Exception
             Call msgError(ex, "")
