@@ -45,7 +45,7 @@ Public Class Tab_Mitarb
    ''' </summary>
    Public Shared Function GetName1(Nr As Integer) As String
       Dim fn As String = "Function Tab_Mitarb.GetName1 " & Nr
-      Dim ret As String = False
+      Dim ret As String = ""
       Try
          Dim Mitarb As New Tab_Mitarb(Nr)
          ret = Mitarb.Name1
