@@ -40,6 +40,7 @@ Public MustInherit Class Tab_MitarbBueroList_Base
             Else
                 bRet = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = bRet
         Catch ex As Exception
             msgError(ex, "")
         End Try
