@@ -42,6 +42,7 @@ Public MustInherit Class Tab_MitarbList_Base
             Else
                 ret = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = ret
 
         Catch ex As Exception
             msgError(ex, "")
