@@ -46,6 +46,7 @@ Public MustInherit Class Tab_MobilBelegSumList_Base
             Else
                 bRet = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = bRet
         Catch ex As Exception
             msgError(ex, "")
         End Try
