@@ -14,6 +14,9 @@ Public MustInherit Class Tab_MobilBelegSum_Base
     Public Property Belegart As String = ""
     Public Property Nr As Integer = 0
 
+    Private _KeyBelegart As String = Nothing
+    Private _KeyNr As Integer = 0
+
     Public Sub New()
         '0-Nothing
         DB_Check_Init(DBGrp)
@@ -77,6 +80,7 @@ Public MustInherit Class Tab_MobilBelegSum_Base
             ' Set before any work so that a missing connection, a failed query or an empty result
             ' all leave NoMatch True.
             NoMatch = True
+            _KeyBelegart = Nothing
             ' Each call gets its own connection and disposes it at the end of the Using block.
             Using conn As OleDbConnection = dbProjekt.getConnOleDB()
                 If Not IsNothing(conn) Then
@@ -99,6 +103,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             While DR.Read()
                                 Belegart = col_Str(DR, "Belegart", 0)
                                 Nr = col_int(DR, "Nr")
+                                _KeyBelegart = Belegart
+                                _KeyNr = Nr
                                 NoMatch = False
                                 Exit While
                             End While
@@ -119,6 +125,7 @@ Public MustInherit Class Tab_MobilBelegSum_Base
         Const cFun As String = "Function Tab_MobilBelegSum_Base.Read "
         Try
             NoMatch = True
+            _KeyBelegart = Nothing
             Using conn As MySqlConnection = dbProjekt.getConnMySQL()
                 If Not IsNothing(conn) Then
                     Dim sSQL As String = "SELECT * FROM " & TableName
@@ -139,6 +146,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             While DR.Read()
                                 Belegart = col_Str(DR, "Belegart", 0)
                                 Nr = col_int(DR, "Nr")
+                                _KeyBelegart = Belegart
+                                _KeyNr = Nr
                                 NoMatch = False
                                 Exit While
                             End While
@@ -191,6 +200,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             ' True means the statement ran without an error; it does not report
                             ' how many rows were written.
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             ' ConnectionState.Closed is 0, so the implicit Boolean is True for any
                             ' other state and the close runs only when the connection is not
@@ -226,6 +237,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             command.ExecuteScalar()
                             conn.Close()
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             If conn.State Then conn.Close()
                             msgError(ex, "")
@@ -268,8 +281,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                     Using command As OleDbCommand = New OleDbCommand(SQL, conn)
                         command.Parameters.Add("@Belegart", OleDbType.VarChar).Value = c_left(Belegart, 50)
                         command.Parameters.Add("@Nr", OleDbType.Integer).Value = Nr
-                        command.Parameters.Add("@wBelegart", OleDbType.VarChar).Value = If(Belegart, "")
-                        command.Parameters.Add("@wNr", OleDbType.Integer).Value = Nr
+                        command.Parameters.Add("@wBelegart", OleDbType.VarChar).Value = If(_KeyBelegart, If(Belegart, ""))
+                        command.Parameters.Add("@wNr", OleDbType.Integer).Value = If(_KeyBelegart Is Nothing, Nr, _KeyNr)
                         Try
                             conn.Open()
                             ' ExecuteScalar gives no row count, so True is returned even when no
@@ -277,6 +290,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             command.ExecuteScalar()
                             conn.Close()
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             If conn.State Then conn.Close()
                             msgError(ex, "")
@@ -303,13 +318,15 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                     Using command As MySqlCommand = New MySqlCommand(SQL, conn)
                         command.Parameters.AddWithValue("@Belegart", c_left(Belegart, 50))
                         command.Parameters.AddWithValue("@Nr", Nr)
-                        command.Parameters.AddWithValue("@wBelegart", If(Belegart, ""))
-                        command.Parameters.AddWithValue("@wNr", Nr)
+                        command.Parameters.AddWithValue("@wBelegart", If(_KeyBelegart, If(Belegart, "")))
+                        command.Parameters.AddWithValue("@wNr", If(_KeyBelegart Is Nothing, Nr, _KeyNr))
                         Try
                             conn.Open()
                             command.ExecuteScalar()
                             conn.Close()
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             If conn.State Then conn.Close()
                             msgError(ex, "")
