@@ -70,7 +70,8 @@ Public MustInherit Class Tab_MobilSpoolList_Base
 			If Len(sOrderBy) Then
 				SQL = SQL & " ORDER BY " & sOrderBy
 			End If
-			Fill_MySQL_U(SQL)
+			ret = Fill_MySQL_U(SQL)
+			OK = ret
 
 		Catch ex As Exception
 			msgError(ex)
@@ -136,7 +137,8 @@ Public MustInherit Class Tab_MobilSpoolList_Base
 			If Len(sOrderBy) Then
 				SQL = SQL & " ORDER BY " & sOrderBy
 			End If
-			Fill_Access_U(SQL)
+			ret = Fill_Access_U(SQL)
+			OK = ret
 
 		Catch ex As Exception
 			msgError(ex)
