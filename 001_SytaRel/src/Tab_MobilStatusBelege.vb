@@ -17,7 +17,7 @@ Public Class Tab_MobilStatusBelege
     Shared Function Add(Belegart As String, BelegNr As Long, MitarbeiterNr As Long, Status As String, ProjektID As Long, Optional Bemerkungen As String = "") As Boolean
         Add = False
         Try
-            Bemerkungen = Replace(Bemerkungen, Chr(10), Chr(13) + Chr(10))
+            Bemerkungen = Replace(Replace(Bemerkungen, Chr(13) + Chr(10), Chr(10)), Chr(10), Chr(13) + Chr(10))
 
             Dim TMP = New Tab_MobilStatusBelege()
             TMP.Belegart = Belegart
