@@ -40,6 +40,7 @@ Public MustInherit Class Tab_MobilStatusBelegeList_Base
             Else
                 Fill = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = Fill
         Catch ex As Exception
             msgError(ex, "")
         End Try
