@@ -87,7 +87,8 @@ Public MustInherit Class Tab_MobilStatusList_Base
                 SQL &= " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_MySQL_U(SQL)
+            bRet = Fill_MySQL_U(SQL)
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
@@ -164,7 +165,8 @@ Public MustInherit Class Tab_MobilStatusList_Base
                 SQL &= " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_Access_U(SQL)
+            bRet = Fill_Access_U(SQL)
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
