@@ -44,6 +44,7 @@ Public MustInherit Class Tab_PreislisteList_Base
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
             bRC = Fill_MySQL_U(SQL)
+            OK = bRC
 
         Catch ex As Exception
             Call msgError(ex, "")
@@ -87,6 +88,7 @@ Public MustInherit Class Tab_PreislisteList_Base
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
             bRC = Fill_Access_U(SQL)
+            OK = bRC
 
         Catch ex As Exception
             Call msgError(ex, "")
