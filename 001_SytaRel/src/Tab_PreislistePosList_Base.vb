@@ -49,6 +49,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
             Else
                 bRet = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = bRet
 
         Catch ex As Exception
             msgError(ex, "")
