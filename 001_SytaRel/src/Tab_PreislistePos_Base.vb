@@ -11,6 +11,8 @@ Public MustInherit Class Tab_PreislistePos_Base
     Public Property Grp As String = ""
     Public Property Referenz As Integer = 0
     Public Property Rabatt As Double = 0
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Sub New()
         modDB.DB_Check_Init(DBGrp)
@@ -22,7 +24,9 @@ Public MustInherit Class Tab_PreislistePos_Base
             Nr = _Nr
             IdentNr = _IdentNr
             Dim sFilter As String = "Nr = " & Nr & " and IdentNr = '" & SqlText(IdentNr) & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -40,7 +44,9 @@ Public MustInherit Class Tab_PreislistePos_Base
             Nr = _Nr
             IdentNr = _IdentNr
             Dim sFilter As String = "Nr = " & Nr & " and IdentNr = '" & SqlText(IdentNr) & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -68,7 +74,7 @@ Public MustInherit Class Tab_PreislistePos_Base
                 If Not IsNothing(myConn) Then
                     Dim mySQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) <> 0 Then
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         mySQL = mySQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
@@ -113,7 +119,7 @@ Public MustInherit Class Tab_PreislistePos_Base
                 If Not IsNothing(myConn) Then
                     Dim mySQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) <> 0 Then
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         mySQL = mySQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
