@@ -39,6 +39,7 @@ Public MustInherit Class Tab_ProjektList_Base
             Else
                 b = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = b
 
         Catch ex As Exception
             msgError(ex, "")
@@ -59,7 +60,7 @@ Public MustInherit Class Tab_ProjektList_Base
             If c_len(sFilter) <> 0 Then SQL = SQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then SQL = SQL & " ORDER BY " & sOrderBy
 
-            Fill_MySQL_U(SQL)
+            b = Fill_MySQL_U(SQL)
 
         Catch ex As Exception
             msgError(ex, "")
@@ -132,7 +133,7 @@ Public MustInherit Class Tab_ProjektList_Base
             If c_len(sFilter) <> 0 Then SQL = SQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then SQL = SQL & " ORDER BY " & sOrderBy
 
-            Fill_Access_U(SQL)
+            b = Fill_Access_U(SQL)
 
         Catch ex As Exception
             msgError(ex, "")
