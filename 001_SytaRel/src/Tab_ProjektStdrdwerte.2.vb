@@ -63,7 +63,8 @@ Public MustInherit Class Tab_ProjektStdrdwerteList_Base
         strSQL = strSQL & " ORDER BY " & sOrderBy
       End If
 
-      Fill_MySQL_U(strSQL)
+      bResult = Fill_MySQL_U(strSQL)
+      OK = bResult
 
     Catch ex As Exception
       msgError(ex)
@@ -115,7 +116,8 @@ Public MustInherit Class Tab_ProjektStdrdwerteList_Base
         strSQL = strSQL & " ORDER BY " & sOrderBy
       End If
 
-      Fill_Access_U(strSQL)
+      bResult = Fill_Access_U(strSQL)
+      OK = bResult
 
     Catch ex As Exception
       msgError(ex)
