@@ -32,6 +32,7 @@ Public MustInherit Class Tab_RabattKdnLFList_Base
             Else
                 bOK = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = bOK
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
