@@ -33,6 +33,7 @@ Public MustInherit Class Tab_RabattKdnUList_Base
 			Else
 				blnOK = Fill_Access(sFilter, sOrderBy)
 			End If
+			OK = blnOK
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -52,7 +53,7 @@ Public MustInherit Class Tab_RabattKdnUList_Base
 			If Len(sOrderBy) Then
 				sSQL &= " ORDER BY " & sOrderBy
 			End If
-			Fill_MySQL_U(sSQL)
+			blnOK = Fill_MySQL_U(sSQL)
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -95,7 +96,7 @@ Public MustInherit Class Tab_RabattKdnUList_Base
 			If Len(sOrderBy) Then
 				sSQL &= " ORDER BY " & sOrderBy
 			End If
-			Fill_Access_U(sSQL)
+			blnOK = Fill_Access_U(sSQL)
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
