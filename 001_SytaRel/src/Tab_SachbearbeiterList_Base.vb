@@ -51,7 +51,8 @@ Public MustInherit Class Tab_SachbearbeiterList_Base
             If c_len(sFilter) <> 0 Then SQL = SQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then SQL = SQL & " ORDER BY " + sOrderBy
 
-            Fill_MySQL_U(SQL)
+            b = Fill_MySQL_U(SQL)
+            OK = b
 
         Catch ex As Exception
             msgError(ex, "")
@@ -105,7 +106,8 @@ Public MustInherit Class Tab_SachbearbeiterList_Base
             If c_len(sFilter) <> 0 Then SQL = SQL & " WHERE " & sFilter
             If Len(sOrderBy) <> 0 Then SQL = SQL & " ORDER BY " + sOrderBy
 
-            Fill_Access_U(SQL)
+            b = Fill_Access_U(SQL)
+            OK = b
 
         Catch ex As Exception
             msgError(ex, "")
