@@ -58,7 +58,7 @@ Public Class Tab_StatusAbarbeitung
 
             ' Option Compare Text makes this match ignore case. "05 Berechnet", any other value
             ' and a failed load all give False.
-            Select Case oStatAbart.Status
+            Select Case oStatAbart.Masterstatus
                 Case MASTER_STATUS_ANGELEGT, MASTER_STATUS_BEAUFTRAGT, MASTER_STATUS_NICHT_ABGESCHLOSSEN, MASTER_STATUS_ABGESCHOSSEN
                     bResult = True
                 Case Else
