@@ -52,6 +52,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
             Else
                 bResult = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = bResult
 
         Catch ex As Exception
             msgError(ex, "")
