@@ -26,8 +26,8 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
     Public Property IconIsFile As Boolean = False
     Public Property IconName As String = ""
     ''' <summary>
-    ''' Typed as Object: reads fill it from col_Str, while the Access writes send it as
-    ''' LongVarBinary.
+    ''' Typed as Object: reads fill it from col_Str, while the Access writes send a string as
+    ''' LongVarChar and any other value as LongVarBinary.
     ''' </summary>
     Public Property IconFileBase64 As Object
     Public Property MasterStatus As String = ""
@@ -242,7 +242,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                         com_db.Parameters.Add("@KzAuthMitarbeiter", OleDbType.Boolean).Value = Me.KzAuthMitarbeiter
                         com_db.Parameters.Add("@IconIsFile", OleDbType.Boolean).Value = Me.IconIsFile
                         com_db.Parameters.Add("@IconName", OleDbType.VarChar).Value = c_left(Me.IconName, 50)
-                        com_db.Parameters.Add("@IconFileBase64", OleDbType.LongVarBinary).Value = Me.IconFileBase64
+                        com_db.Parameters.Add("@IconFileBase64", If(TypeOf Me.IconFileBase64 Is String, OleDbType.LongVarChar, OleDbType.LongVarBinary)).Value = Me.IconFileBase64
                         com_db.Parameters.Add("@MasterStatus", OleDbType.VarChar).Value = c_left(Me.MasterStatus, 50)
 
                         Try
@@ -348,7 +348,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                         com_db.Parameters.Add("@KzAuthMitarbeiter", OleDbType.Boolean).Value = Me.KzAuthMitarbeiter
                         com_db.Parameters.Add("@IconIsFile", OleDbType.Boolean).Value = Me.IconIsFile
                         com_db.Parameters.Add("@IconName", OleDbType.VarChar).Value = c_left(Me.IconName, 50)
-                        com_db.Parameters.Add("@IconFileBase64", OleDbType.LongVarBinary).Value = Me.IconFileBase64
+                        com_db.Parameters.Add("@IconFileBase64", If(TypeOf Me.IconFileBase64 Is String, OleDbType.LongVarChar, OleDbType.LongVarBinary)).Value = Me.IconFileBase64
                         com_db.Parameters.Add("@MasterStatus", OleDbType.VarChar).Value = c_left(Me.MasterStatus, 50)
                         com_db.Parameters.Add("@Status", OleDbType.VarChar).Value = Me.Status
 
