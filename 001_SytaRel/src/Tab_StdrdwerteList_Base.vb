@@ -64,7 +64,8 @@ Public MustInherit Class Tab_StdrdwerteList_Base
             If c_len(sFilter) Then SQL = SQL & " WHERE " & sFilter
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
-            Fill_MySQL_U(SQL)
+            Antw = Fill_MySQL_U(SQL)
+            OK = Antw
 
         Catch ex As Exception
             msgError(ex, "")
@@ -115,7 +116,8 @@ Public MustInherit Class Tab_StdrdwerteList_Base
             If c_len(sFilter) Then SQL = SQL & " WHERE " & sFilter
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
-            Fill_Access_U(SQL)
+            Antw = Fill_Access_U(SQL)
+            OK = Antw
         Catch ex As Exception
             msgError(ex, "")
         End Try
