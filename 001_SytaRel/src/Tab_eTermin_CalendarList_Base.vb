@@ -77,7 +77,8 @@ Public MustInherit Class Tab_eTermin_CalendarList_Base
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_MySQL_U(sSQL)
+            Fill_MySQL = Fill_MySQL_U(sSQL)
+            OK = Fill_MySQL
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -136,7 +137,8 @@ Public MustInherit Class Tab_eTermin_CalendarList_Base
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_Access_U(sSQL)
+            Fill_Access = Fill_Access_U(sSQL)
+            OK = Fill_Access
         Catch ex As Exception
             msgError(ex, "")
         End Try
