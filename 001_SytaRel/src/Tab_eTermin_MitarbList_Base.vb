@@ -65,7 +65,7 @@ Public MustInherit Class Tab_eTermin_MitarbList_Base
 			If c_len(sFilter) Then SQL &= " WHERE " & sFilter
 			If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
 
-			Fill_MySQL_U(SQL)
+			Ret = Fill_MySQL_U(SQL) : OK = Ret
 
 
 		Catch ex As Exception
@@ -121,7 +121,7 @@ Public MustInherit Class Tab_eTermin_MitarbList_Base
 			If c_len(sFilter) Then SQL &= " WHERE " & sFilter
 			If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
 
-			Fill_Access_U(SQL)
+			Ret = Fill_Access_U(SQL) : OK = Ret
 
 
 		Catch ex As Exception
