@@ -85,7 +85,8 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
       If c_len(sFilter) Then SQL &= " WHERE " & sFilter
       If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
 
-      Call Fill_MySQL_U(SQL)
+      Fill_MySQL = Fill_MySQL_U(SQL)
+      OK = Fill_MySQL
 
     Catch ex As Exception
       Call msgError(ex, "")
@@ -140,7 +141,8 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
       If c_len(sFilter) Then SQL &= " WHERE " & sFilter
       If Len(sOrderBy) Then SQL &= " ORDER BY " & sOrderBy
 
-      Call Fill_Access_U(SQL)
+      Fill_Access = Fill_Access_U(SQL)
+      OK = Fill_Access
 
     Catch ex As Exception
       Call msgError(ex, "")
