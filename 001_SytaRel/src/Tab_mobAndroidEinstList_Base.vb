@@ -69,7 +69,8 @@ Public MustInherit Class Tab_mobAndroidEinstList_Base
             If Len(sOrderBy) Then
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(sSQL)
+            bOk = Fill_MySQL_U(sSQL)
+            OK = bOk
 
         Catch ex As Exception
             msgError(ex, "")
@@ -125,7 +126,8 @@ Public MustInherit Class Tab_mobAndroidEinstList_Base
             If Len(sOrderBy) Then
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(sSQL)
+            bOk = Fill_Access_U(sSQL)
+            OK = bOk
 
         Catch ex As Exception
             msgError(ex, "")
