@@ -306,7 +306,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
                         cmd.Parameters.Add("@DateiType", OleDbType.VarChar).Value = c_left(Me.DateiType, 10)
                         ' A Nothing Name is sent as an empty string, so it matches rows whose Name
                         ' is empty instead of binding a null.
-                        cmd.Parameters.Add("@Name", OleDbType.VarChar).Value = If(Me.Name, "")
+                        cmd.Parameters.Add("@Name", OleDbType.VarChar).Value = c_left(If(Me.Name, ""), 50)
                         Try
                             conn.Open()
                             cmd.ExecuteScalar()
@@ -338,7 +338,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
 
                         cmd.Parameters.AddWithValue("@Wert", Me.Wert)
                         cmd.Parameters.AddWithValue("@DateiType", c_left(Me.DateiType, 10))
-                        cmd.Parameters.AddWithValue("@Name", If(Me.Name, ""))
+                        cmd.Parameters.AddWithValue("@Name", c_left(If(Me.Name, ""), 50))
 
                         Try
                             conn.Open()
