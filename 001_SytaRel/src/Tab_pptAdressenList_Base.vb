@@ -6,7 +6,8 @@ Public MustInherit Class Tab_pptAdressenList_Base
 
     Public Property DBGrp As String                          ' DB-Gruppe
     ''' <summary>
-    ''' Set to False by both constructors and at the start of each Fill_MySQL or Fill_Access.
+    ''' Set to False by both constructors and at the start of each Fill_MySQL or Fill_Access, and to
+    ''' the load's result at its end.
     ''' </summary>
     Public Property OK As Boolean                            ' Status nach Aktion
     Public Property Items As List(Of Tab_pptAdressen)    ' Main-Objects
@@ -112,7 +113,8 @@ Public MustInherit Class Tab_pptAdressenList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_MySQL_U(SQL)
+            bReturn = Fill_MySQL_U(SQL)
+            OK = bReturn
 
         Catch ex As Exception
             msgError(ex, "")
@@ -175,7 +177,8 @@ Public MustInherit Class Tab_pptAdressenList_Base
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
 
-            Fill_Access_U(SQL)
+            bReturn = Fill_Access_U(SQL)
+            OK = bReturn
 
         Catch ex As Exception
             msgError(ex, "")
