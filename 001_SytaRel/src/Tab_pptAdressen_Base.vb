@@ -22,6 +22,8 @@ Public MustInherit Class Tab_pptAdressen_Base
     'Felder und Variablen
     Public Property Ppt As String = ""
     Public Property Value As String = ""
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     '---------------------------------------------------------------------------
     ' constructor
@@ -61,7 +63,9 @@ Public MustInherit Class Tab_pptAdressen_Base
 
             'Datensatz laden
             '-----------------------
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -96,7 +100,9 @@ Public MustInherit Class Tab_pptAdressen_Base
             Ppt = _Ppt
             Dim sFilter As String = "Ppt = '" & QuoteValue(Ppt) & "'"
 
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -149,7 +155,7 @@ Public MustInherit Class Tab_pptAdressen_Base
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
                         ' in case of wildcards
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -200,7 +206,7 @@ Public MustInherit Class Tab_pptAdressen_Base
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
                         ' in case of wildcards
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
