@@ -63,7 +63,8 @@ Public MustInherit Class Tab_pptProjektList_Base
             If Len(sOrderBy) Then
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
-            Fill_MySQL_U(SQL)
+            Result = Fill_MySQL_U(SQL)
+            OK = Result
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -112,7 +113,8 @@ Public MustInherit Class Tab_pptProjektList_Base
             If Len(sOrderBy) Then
                 SQL = SQL & " ORDER BY " & sOrderBy
             End If
-            Fill_Access_U(SQL)
+            Result = Fill_Access_U(SQL)
+            OK = Result
         Catch ex As Exception
             msgError(ex)
         End Try
