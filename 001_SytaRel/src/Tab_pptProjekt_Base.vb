@@ -15,6 +15,9 @@ Public MustInherit Class Tab_pptProjekt_Base
     Public Property Ppt As String = ""
     Public Property Value As String = ""
 
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
+
     Public Sub New()
         ' Runs for the PROJEKT group before any read or write uses dbProjekt.
         DB_Check_Init(DBGrp)
@@ -28,7 +31,9 @@ Public MustInherit Class Tab_pptProjekt_Base
             ' The key is placed inside a quoted SQL literal, so it must go through EscapeSQL
             ' first.
             Dim sFilter As String = "Ppt = '" & EscapeSQL(Ppt) & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -48,7 +53,9 @@ Public MustInherit Class Tab_pptProjekt_Base
         Try
             Ppt = _Ppt
             Dim sFilter As String = "Ppt = '" & EscapeSQL(Ppt) & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -84,8 +91,9 @@ Public MustInherit Class Tab_pptProjekt_Base
                 Dim sSQL = "SELECT * FROM " & TableName
                 If Len(sFilter) Then
                     ' Every '*' in the filter becomes '%', the wildcard the OleDb provider expects
-                    ' in LIKE. This includes any '*' inside quoted values.
-                    sFilter = Replace(sFilter, "*", "%")
+                    ' in LIKE. This includes any '*' inside quoted values, except in the exact key
+                    ' filter of Read and New.
+                    If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                     sSQL = sSQL & " WHERE " & sFilter
                 End If
                 If Len(sOrderBy) Then sSQL = sSQL & " ORDER BY " & sOrderBy
@@ -123,8 +131,8 @@ Public MustInherit Class Tab_pptProjekt_Base
                 Dim sSQL = "SELECT * FROM " & TableName
                 If Len(sFilter) Then
                     ' Every '*' in the filter becomes '%' for MySQL LIKE, including any '*' inside
-                    ' quoted values.
-                    sFilter = Replace(sFilter, "*", "%")
+                    ' quoted values, except in the exact key filter of Read and New.
+                    If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                     sSQL = sSQL & " WHERE " & sFilter
                 End If
                 If Len(sOrderBy) Then sSQL = sSQL & " ORDER BY " & sOrderBy
