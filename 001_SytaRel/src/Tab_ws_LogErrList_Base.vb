@@ -69,7 +69,8 @@ Public MustInherit Class Tab_ws_LogErrList_Base
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_MySQL_U(sSQL)
+            erg = Fill_MySQL_U(sSQL)
+            OK = erg
 
         Catch ex As Exception
             msgError(ex, "")
@@ -138,7 +139,8 @@ Public MustInherit Class Tab_ws_LogErrList_Base
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_Access_U(sSQL)
+            erg = Fill_Access_U(sSQL)
+            OK = erg
 
         Catch ex As Exception
             msgError(ex, "")
