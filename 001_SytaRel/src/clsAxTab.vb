@@ -92,7 +92,8 @@ Public MustInherit Class Tab_LohnartenList_Base
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_MySQL_U(sSQL)
+            Fill_MySQL = Fill_MySQL_U(sSQL)
+            OK = Fill_MySQL
 
         Catch ex As Exception
             msgError(ex, String.Empty)
@@ -149,7 +150,8 @@ Public MustInherit Class Tab_LohnartenList_Base
                 sSQL = sSQL & " ORDER BY " & sOrderBy
             End If
 
-            Call Fill_Access_U(sSQL)
+            Fill_Access = Fill_Access_U(sSQL)
+            OK = Fill_Access
 
         Catch ex As Exception
             msgError(ex, String.Empty)
