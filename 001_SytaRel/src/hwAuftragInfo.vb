@@ -72,8 +72,8 @@ Public Class hwAuftragInfo
             Belegart = _belegart
             Nr = _Nr
 
-            ' Nr must fit in Integer for this constructor. A larger value overflows and is only
-            ' logged.
+            ' Nr must fit in Integer for this constructor. A larger value overflows, is logged
+            ' and sets NoMatch.
             Dim tabAuf As New Tab_Auftrag(Belegart, Nr)
             NoMatch = tabAuf.NoMatch
             If Not tabAuf.NoMatch Then
@@ -106,6 +106,7 @@ Public Class hwAuftragInfo
             End If
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 
@@ -146,6 +147,7 @@ Public Class hwAuftragInfo
             End If
 
         Catch ex As Exception
+            NoMatch = True
             msgError(ex, "")
         End Try
 
