@@ -1174,7 +1174,7 @@ L1:
 
     End Function
     Function getUser() As String
-        getUser = System.Environment.UserDomainName
+        getUser = System.Environment.UserName
     End Function
 
     ''' <summary>
@@ -1786,10 +1786,12 @@ L0:
             Dim startInfo As New ProcessStartInfo()
             startInfo.FileName = sFileEXE
             startInfo.Arguments = sArguments
-            Diagnostics.Process.Start(startInfo)
+            Using proc As Process = Diagnostics.Process.Start(startInfo)
+            End Using
+            shell = True
 
         Catch ex As Exception
-
+            msgError(ex, "")
         End Try
     End Function
 
@@ -1812,6 +1814,7 @@ L0:
             proc.Start()
             proc.WaitForExit()
             proc.Dispose()
+            ShellAndWait = True
 
         Catch ex As Exception
         End Try
