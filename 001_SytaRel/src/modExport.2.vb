@@ -19,7 +19,7 @@ Partial Module modExport
         Dim retVal As Boolean = False
         Try
             ' The flag makes a second call during a running pass do nothing. It is cleared at the
-            ' end of the pass only if no exception escaped the loop and the work-time export.
+            ' end of the pass, or in the Catch block when an exception escapes the pass.
             If cEinst.StatusExportGestartet = False Then
                 cEinst.StatusExportGestartet = True
                 ' Picks only unsent Android entries with no recorded send error. An entry whose
@@ -29,6 +29,7 @@ Partial Module modExport
                 Dim sl As New Tab_MobilSpoolList(filter, "Erstellt")
                 Dim ok As Boolean = False
                 For Each item As Tab_MobilSpool In sl.Items
+                    ok = False
                     ' The log context is set per entry so that error messages written during its
                     ' handling name the document type, number and employee.
                     cEinst.logAktion = "Export"
@@ -94,6 +95,7 @@ Partial Module modExport
                 cEinst.StatusExportGestartet = False
             End If
         Catch ex As Exception
+            cEinst.StatusExportGestartet = False
             msgError(ex, "")
         End Try
         ' The log context is cleared even after an exception, so later log writes are not tagged
@@ -141,6 +143,7 @@ Partial Module modExport
                 ' The list is semicolon-separated, for example "12;0;7". The same JSON is sent to
                 ' employees 12 and 7, and entries that convert to 0 are skipped.
                 Dim mitarbListe() As String = Split(change.MitarbeiterListe, ";")
+                Dim allSent As Boolean = True
                 For Each mit In mitarbListe
                     Dim mitNr As Integer = c_int(mit)
                     If mitNr <> 0 Then
@@ -152,15 +155,18 @@ Partial Module modExport
                         File.WriteAllText(ws.TempFile, json)
 
                         retVal = ws.putArbeitszeit(GUID, mitNr, json)
+                        If ws.OK = False Then allSent = False
                         cWSLog.WriteLog("Export", "Arbeitszeit", GUID, CInt(mit),
                                     "", ws.TempFile, 0, ws.LastErr, "")
                     End If
                 Next
-                ' This runs only when the dataset was built. If building threw, the change keeps
-                ' ZuSenden and is picked up again next time.
-                change.ZuSenden = False
-                change.SendeDat = Now
-                change.Update()
+                ' This runs only when the dataset was built and every send succeeded. Otherwise
+                ' the change keeps ZuSenden and is picked up again next time.
+                If allSent = True Then
+                    change.ZuSenden = False
+                    change.SendeDat = Now
+                    change.Update()
+                End If
 
             End If
             retVal = True
