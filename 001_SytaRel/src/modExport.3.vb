@@ -303,7 +303,7 @@ Partial Module modExport
                 jarrStatusHis.Add(Token)
             Next
             jObj.Add("AuftragStatusHis", jarrStatusHis)
-
+            bReturn = True
         Catch ex As Exception
             msgError(ex)
         End Try
