@@ -344,7 +344,7 @@ Partial Module modExport
             With cEinst
                 .StatusExportGestartet = False
             End With
-            ExportRunning = True
+            ExportRunning = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
