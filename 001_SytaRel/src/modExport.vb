@@ -404,14 +404,14 @@ Partial Module modExport
             Catch ex As Exception
                 ws.Abort()
                 MobilStatus_SetSendefehler(ex.Message + " " + ex.StackTrace)
-                msgError(resp.ErrorText)
+                msgError(ex)
                 bcontinue = False
             End Try
 
             ' ErrorNr 99 is the failure code. Any other value is treated as success.
-            If resp.ErrorNr <> 99 Then
+            If bcontinue AndAlso resp.ErrorNr <> 99 Then
                 bcontinue = True
-            Else
+            ElseIf bcontinue Then
                 MobilStatus_SetSendefehler(resp.ErrorText)
 
                 msgError(resp.ErrorText)
@@ -423,6 +423,7 @@ Partial Module modExport
                 For Each MitarbBuroZeile As DataRow In dtResult.Rows
                     Dim DataSet As New DataSet
                     DataSet.Clear()
+                    MyConn = New MySqlConnection(strConn)
                     Using MyConn
                         Dim sBueroNr As String = ""
                         If Not IsDBNull(MitarbBuroZeile("Buero")) Then sBueroNr = MitarbBuroZeile("Buero").ToString()
@@ -506,6 +507,7 @@ Partial Module modExport
                                     End If
 
                                     Dim resp_post As StammResponse = New StammResponse
+                                    Dim bPostOk As Boolean = True
 
                                     Try
                                         ws_post.Open()
@@ -514,13 +516,14 @@ Partial Module modExport
                                     Catch ex As Exception
                                         ws_post.Abort()
                                         MobilStatus_SetSendefehler(ex.Message + " " + ex.StackTrace)
-                                        msgError(resp.ErrorText)
+                                        msgError(ex)
                                         bcontinue = False
+                                        bPostOk = False
                                     End Try
 
-                                    If resp_post.ErrorNr <> 99 Then
+                                    If bPostOk AndAlso resp_post.ErrorNr <> 99 Then
                                         cWSLog.WriteLog("Export", sBueroNr + "|" + sBueroNr, 0, 0, "Function WS_Stammdaten_MitarbBuero_Upload_SQL", "", 0)
-                                    Else
+                                    ElseIf bPostOk Then
                                         MobilStatus_SetSendefehler(resp_post.ErrorText)
                                         msgError(resp_post.ErrorText)
                                         bcontinue = False
