@@ -495,16 +495,16 @@ Module modImport
     End Function
 
     ''' <summary>
-    ''' Each worker is started only while its flag is True. The flag goes False when a run starts
-    ''' and back to True in RunWorkerCompleted, so a busy worker is never started.
+    ''' Each worker is started only while its flag is True and it is not busy. The flag goes False
+    ''' when a run starts and back to True in RunWorkerCompleted.
     ''' </summary>
     Public Sub ImportDo()
 
-        If ImportRunningAuftrag Then
+        If ImportRunningAuftrag And Not bgwImpAuftrag.IsBusy Then
             bgwImpAuftrag.RunWorkerAsync()
         End If
 
-        If ImportRunningDok Then
+        If ImportRunningDok And Not bgwImpDok.IsBusy Then
             bgwImpDok.RunWorkerAsync()
         End If
 
@@ -895,7 +895,8 @@ Module modImport
 
                 ElseIf zeit.PosID > 0 Then
 
-                    ImpAuftrag_Arbeitszeit_Copy2Pos(lohn99, zeit, auftrag)
+                    Dim nPosIDAkt As Integer = ImpAuftrag_Arbeitszeit_Copy2Pos(lohn99, zeit, auftrag)
+                    If nPosIDAkt <> 0 Then zeit.PosID = nPosIDAkt
 
                 End If
 
@@ -959,6 +960,8 @@ Module modImport
                     ' employee 2 counts as absent, because ";5;12;" is not Like "*;2;*".
                     If Not (";" & BelegMitarbListeStr & ";") Like "*;" & mobZeit.MitarbNr & ";*" Then
                         zc.MitarbeiterListe = str_sTrenners(BelegMitarbListeStr, ";", mobZeit.MitarbNr)
+                    Else
+                        zc.MitarbeiterListe = BelegMitarbListeStr
                     End If
                     If Len(zc.MitarbeiterListe) > 0 Then
                         zc.ZuSenden = True
@@ -1131,6 +1134,7 @@ Module modImport
             End If
 
         Catch ex As Exception
+            msgError(ex)
 
         End Try
     End Function
@@ -1492,7 +1496,7 @@ Module modImport
                             End If
 
                             If cEinst.ArbeitstundenMitLohnGrpText Then
-                                ztAndereMitarb.Arbeiten = str_sNLs(ztAndereMitarb.Arbeiten, mobArbeitszeit.Arbeiten)
+                                ztAndereMitarb.Arbeiten = str_sNLs(ztAndereMitarb.Arbeiten, lohn99.PosZusText)
                             End If
 
                             ztAndereMitarb.LohnProStdGes = runden(ztAndereMitarb.LohnProStd * ztAndereMitarb.Stunden, 2)
@@ -1797,9 +1801,9 @@ Module modImport
             End If
 
             If kzNewNrOK Then
-                ' The server learns the office number as "A" plus Nr, for example "A1234", in
-                ' place of the mobile number it was sent under.
-                Call setNewAuftragNrToServer("A", CStr(auftrag.Nr), mobAuftrag.AuftragNr, mobAuftrag.MitarbNr)
+                ' The server learns the office number as "A" plus Nr ("W" for a WaBericht), for
+                ' example "A1234", in place of the mobile number it was sent under.
+                Call setNewAuftragNrToServer(If(auftrag.Belegart = "WaBericht", "W", "A"), CStr(auftrag.Nr), mobAuftrag.AuftragNr, mobAuftrag.MitarbNr)
             End If
 
         Catch ex As Exception
