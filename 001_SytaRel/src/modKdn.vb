@@ -79,8 +79,8 @@ Public Class Mob_Kdn
 
         Try
             ' Legge i dati dei clienti.
-            dt = ds.Tables("Anlagen")
-            ' Rows come from the table named "Anlagen". Tables(name) returns Nothing when no
+            dt = ds.Tables("Kdn")
+            ' Rows come from the table named "Kdn". Tables(name) returns Nothing when no
             ' such table exists, and the loop then throws into the Catch.
             For Each rc As DataRow In dt.Rows
                 ' Every row overwrites this same object, so afterwards the properties hold the
@@ -239,6 +239,7 @@ Public Class Mob_KdnDT
             newRow("KdnHinweis") = mobKdn.KdnHinweis
 
             dt.Rows.Add(newRow)
+            Ok = True
 
         Catch ex As Exception
             msgError(ex, "")
