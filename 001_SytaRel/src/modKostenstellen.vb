@@ -97,6 +97,8 @@ Public Class Mob_KostenstellenDT
 
             dt.Rows.Add(newRow)
 
+            Ok = True
+
         Catch ex As Exception
             msgError(ex, "")
         End Try
