@@ -98,6 +98,8 @@ Public Class Mob_ProjektListeDT
 
             dt.Rows.Add(newRow)
 
+            Ok = True
+
         Catch ex As Exception
             msgError(ex, "")
         End Try
