@@ -227,6 +227,7 @@ Public Class SytaRel_Monitor
                     ' a new file.
                     If fiError.Length > 2097152 Then 'Over 2 megabyte make new error log
                         Dim newName As String = fiError.DirectoryName & "\" & Format(Now, "yyyy-MM-dd") & "_" & fiError.Name
+                        If IO.File.Exists(newName) Then newName = fiError.DirectoryName & "\" & Format(Now, "yyyy-MM-dd_HHmmss") & "_" & fiError.Name
                         fiError.MoveTo(newName)
                     End If
                 End If
@@ -261,7 +262,7 @@ Public Class SytaRel_Monitor
                         End If
                     Else
                         Item.ForeColor = Color.Black
-                        Item.Font = New Font(Item.Font, FontStyle.Regular)
+                        If Item.Font.Style <> FontStyle.Regular Then Item.Font = New Font(Item.Font, FontStyle.Regular)
 
                         Item.Text = Versionstext
                     End If
