@@ -61,8 +61,7 @@ Partial Public Class IniFile
             End If
         End If
         File.WriteAllLines(Path, lines, Text.Encoding.Default)
-        ' The Windows form of these functions returns result = 0, which is False on success.
-        Return False
+        Return True
     End Function
 
 End Class
