@@ -28,7 +28,9 @@ Module modSonst
             Dim fiError As New FileInfo(Path.Combine(ApplicationPath(), "Error.txt"))
             ' Over 2 MB the log gets today's date in front of its name and a new one starts.
             If fiError.Exists AndAlso fiError.Length > 2097152 Then
-                fiError.MoveTo(Path.Combine(fiError.DirectoryName, Format(Now, "yyyy-MM-dd") & "_" & fiError.Name))
+                Dim sNeu As String = Path.Combine(fiError.DirectoryName, Format(Now, "yyyy-MM-dd") & "_" & fiError.Name)
+                If File.Exists(sNeu) Then sNeu = Path.Combine(fiError.DirectoryName, Format(Now, "yyyy-MM-dd_HHmmss") & "_" & fiError.Name)
+                fiError.MoveTo(sNeu)
             End If
             File.AppendAllText(fiError.FullName, vbCrLf & Now & " " & sText & vbCrLf & New String("-"c, 129))
             SQLite_WriteError(sText)
