@@ -175,7 +175,7 @@ Public Class Mob_AuftragPosMat
         Dim row As DataRow
 
         Try
-            dt = ds.Tables("AuftragPos")
+            dt = ds.Tables("AuftragPosMat")
 
             For Each row In dt.Rows
                 FillOK = FillFromDataRow(row)
