@@ -84,7 +84,7 @@ Public Class Mob_KdnObj
 
     End Sub
     ''' <summary>
-    ''' Reads the "Anlagen" table. Each row overwrites the same properties, so after several rows
+    ''' Reads the "KdnObj" table. Each row overwrites the same properties, so after several rows
     ''' only the last row's values remain, and FillOK reflects that row alone. An empty table leaves
     ''' FillOK unchanged.
     ''' </summary>
@@ -92,7 +92,7 @@ Public Class Mob_KdnObj
         Dim strFktName As String = "Function Mob_Anlagen.FillFromDataSet "
 
         Try
-            Dim dt As DataTable = ds.Tables("Anlagen")
+            Dim dt As DataTable = ds.Tables("KdnObj")
 
             For Each row As DataRow In dt.Rows
                 FillOK = FillFromDataRow(row)
