@@ -55,9 +55,9 @@ Public Class Mob_Termin
     Dim sFunk As String = "Function Mob_Arbeitszeit.FillFromDataSet "
     Dim mDT As DataTable
     Try
-      ' The rows are taken from the "AuftragPos" table. If it holds several rows, the last row
+      ' The rows are taken from the "Termin" table. If it holds several rows, the last row
       ' overwrites the earlier ones, and FillOK reflects only that row.
-      mDT = ds.Tables("AuftragPos")
+      mDT = ds.Tables("Termin")
       For Each row As DataRow In mDT.Rows
         FillOK = FillFromDataRow(row)
       Next
