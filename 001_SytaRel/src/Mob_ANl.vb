@@ -286,7 +286,6 @@ Public Class Mob_AnlagenTypen
         Return jObj
     End Function
     Public Function GetJObj_versuch() As JObject
-        FillOK = False
         Dim jObj As New JObject
         Try
             jObj.Add("AnlTypeBez", AnlTypeBez)
@@ -302,7 +301,6 @@ Public Class Mob_AnlagenTypen
         Return jObj
     End Function
     Function GetJsonStr() As String
-        FillOK = False
         Dim str As String = ""
         Dim jObj As New JObject
 
