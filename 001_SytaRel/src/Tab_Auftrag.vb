@@ -140,7 +140,7 @@ Public Class Tab_Auftrag
     End Function
 
     ''' <summary>
-    ''' Dispatches on the backend. Any error is swallowed and the result is 0.
+    ''' Dispatches on the backend. Any error is logged and the result is 0.
     ''' </summary>
     Public Shared Function GetCount(ByVal Belegart As String, ByVal BelegNr As String) As Long
         Dim res As Long = 0
@@ -154,6 +154,7 @@ Public Class Tab_Auftrag
                 res = tabAuftrag.GetCount_Access(BelegNr)
             End If
         Catch ex As Exception
+            msgError(ex, "")
         End Try
 
         Return res
