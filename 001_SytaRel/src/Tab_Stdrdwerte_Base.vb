@@ -292,9 +292,9 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     Using command As New OleDbCommand(statement, conn)
                         command.Parameters.Add("@typ", OleDbType.VarChar).Value = c_left(typ, 50)
                         command.Parameters.Add("@Wert", OleDbType.VarChar).Value = c_left(Wert, 250)
-                        ' feld is sent as is, without the 50-character cut Insert applies. Nothing
-                        ' becomes an empty key.
-                        command.Parameters.Add("@feld", OleDbType.VarChar).Value = If(feld, "")
+                        ' feld gets the 50-character cut Insert applies. Nothing becomes an empty
+                        ' key.
+                        command.Parameters.Add("@feld", OleDbType.VarChar).Value = c_left(feld, 50)
                         Try
                             conn.Open()
                             command.ExecuteScalar()
@@ -328,7 +328,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     Using command As New MySqlCommand(statement, conn)
                         command.Parameters.AddWithValue("@typ", c_left(typ, 50))
                         command.Parameters.AddWithValue("@Wert", c_left(Wert, 250))
-                        command.Parameters.AddWithValue("@feld", If(feld, ""))
+                        command.Parameters.AddWithValue("@feld", c_left(feld, 50))
                         Try
                             conn.Open()
                             command.ExecuteScalar()
