@@ -350,7 +350,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                         com_db.Parameters.Add("@IconName", OleDbType.VarChar).Value = c_left(Me.IconName, 50)
                         com_db.Parameters.Add("@IconFileBase64", If(TypeOf Me.IconFileBase64 Is String, OleDbType.LongVarChar, OleDbType.LongVarBinary)).Value = Me.IconFileBase64
                         com_db.Parameters.Add("@MasterStatus", OleDbType.VarChar).Value = c_left(Me.MasterStatus, 50)
-                        com_db.Parameters.Add("@Status", OleDbType.VarChar).Value = Me.Status
+                        com_db.Parameters.Add("@Status", OleDbType.VarChar).Value = c_left(Me.Status, 50)
 
                         Try
                             con_db.Open()
@@ -390,7 +390,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                         com_db.Parameters.AddWithValue("@IconName", c_left(Me.IconName, 50))
                         com_db.Parameters.AddWithValue("@IconFileBase64", Me.IconFileBase64)
                         com_db.Parameters.AddWithValue("@MasterStatus", c_left(Me.MasterStatus, 50))
-                        com_db.Parameters.AddWithValue("@Status", Me.Status)
+                        com_db.Parameters.AddWithValue("@Status", c_left(Me.Status, 50))
                         Try
                             con_db.Open()
                             com_db.ExecuteScalar()
