@@ -13,6 +13,8 @@ Public MustInherit Class Tab_Arbeitsbericht_Changed_Base
     ''' and ReadByFilter return its negation, so a failed connection also counts as no match.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property GUID As String = ""
     Public Property Deleted As Boolean = False
@@ -43,7 +45,9 @@ Public MustInherit Class Tab_Arbeitsbericht_Changed_Base
             ' GUID = 'a''b'.
             Dim sFilter = "GUID = '" & Replace(GUID, "'", "''") & "'"
 
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex)
@@ -60,7 +64,9 @@ Public MustInherit Class Tab_Arbeitsbericht_Changed_Base
             GUID = _GUID
             Dim sFilter = "GUID = '" & Replace(GUID, "'", "''") & "'"
 
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex)
@@ -108,9 +114,10 @@ Public MustInherit Class Tab_Arbeitsbericht_Changed_Base
             Using (connPN)
                 Dim sql = "SELECT * FROM " & TableName
                 If Len(sFilter) Then
-                    ' Every asterisk becomes a LIKE wildcard, including any inside quoted values.
-                    ' For example, User LIKE 'Mei*' becomes User LIKE 'Mei%'.
-                    sFilter = Replace(sFilter, "*", "%")
+                    ' Every asterisk becomes a LIKE wildcard, including any inside quoted values
+                    ' but the key of Read and New. For example, User LIKE 'Mei*' becomes User
+                    ' LIKE 'Mei%'.
+                    If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                     sql = sql & " WHERE " & sFilter
                 End If
                 If Len(sOrderBy) Then sql = sql & " ORDER BY " & sOrderBy
@@ -170,7 +177,7 @@ Public MustInherit Class Tab_Arbeitsbericht_Changed_Base
             Using (connPN)
                 Dim sql = "SELECT * FROM " & TableName
                 If Len(sFilter) Then
-                    sFilter = Replace(sFilter, "*", "%")
+                    If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                     sql = sql & " WHERE " & sFilter
                 End If
                 If Len(sOrderBy) Then sql = sql & " ORDER BY " & sOrderBy
