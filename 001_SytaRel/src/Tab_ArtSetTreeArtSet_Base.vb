@@ -11,6 +11,8 @@ Public MustInherit Class Tab_ArtSetTreeArtSet_Base
 	Public Property DBGrp As String = "SET"
 	Public Property TableName As String = "ArtSetTreeArtSet"
 	Public Property NoMatch As Boolean = False
+	' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+	Private bExactKey As Boolean = False
 
 	Public Property NodeID As Integer = 0
 	Public Property TitelNr As String = ""
@@ -36,7 +38,9 @@ Public MustInherit Class Tab_ArtSetTreeArtSet_Base
             ' Single quotes are doubled so the value stays one string literal, e.g. NodeID 5 and
             ' TitelNr A'B give "NodeID = 5 and TitelNr = 'A''B'".
             Dim sFilter As String = "NodeID = " & Me.NodeID & " and TitelNr = '" & Replace(Me.TitelNr, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             Call modSonst.msgError(ex, "")
         End Try
@@ -55,7 +59,9 @@ Public MustInherit Class Tab_ArtSetTreeArtSet_Base
 			Me.TitelNr = _TitelNr
 		
             Dim sFilter As String = "NodeID = " & Me.NodeID & " and TitelNr = '" & Replace(Me.TitelNr, "'", "''") & "'"
+			bExactKey = True
 			ReadByFilter(sFilter, "")
+			bExactKey = False
 
 		Catch ex As Exception
 			Call modSonst.msgError(ex, "")
@@ -101,8 +107,9 @@ Public MustInherit Class Tab_ArtSetTreeArtSet_Base
 					' whole table is queried.
 					If Len(sFilter) Then
 						' Every * in the filter becomes %, so TitelNr LIKE 'AB*' is sent as
-						' TitelNr LIKE 'AB%'. This also changes any * inside literals.
-						sFilter = Replace(sFilter, "*", "%")
+						' TitelNr LIKE 'AB%'. This also changes any * inside literals, but not in
+						' the key of Read and New.
+						If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
 						SQL = SQL & " WHERE " & sFilter
 					End If
 
@@ -151,7 +158,7 @@ Public MustInherit Class Tab_ArtSetTreeArtSet_Base
                     Dim SQL As String = "SELECT * FROM " + TableName
                     If Len(sFilter) Then
                         ' Same * to % rewrite as the Access path.
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         SQL = SQL & " WHERE " & sFilter
                     End If
 
