@@ -12,6 +12,8 @@ Public MustInherit Class Tab_Artikel_Base
 
     '***** fields *********************************************
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property IdentNr As String = ""
     Public Property Matchcode As String = ""
     Public Property EAN As String = ""
@@ -97,7 +99,9 @@ Public MustInherit Class Tab_Artikel_Base
             DB_Check_Init(DBGrp)
             IdentNr = _IdentNr
             Dim sFilter As String = "IdentNr = '" & Replace(IdentNr, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -109,7 +113,9 @@ Public MustInherit Class Tab_Artikel_Base
         Try
             IdentNr = _IdentNr
             Dim sFilter As String = "IdentNr = '" & Replace(IdentNr, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex)
         End Try
@@ -144,7 +150,7 @@ Public MustInherit Class Tab_Artikel_Base
                 Using oConn
                     Dim sSql As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
                         sSql = sSql & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then sSql = sSql & " ORDER BY " & sOrderBy
@@ -257,7 +263,7 @@ Public MustInherit Class Tab_Artikel_Base
                 Using oConn
                     Dim sSql As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", , , CompareMethod.Text)
                         sSql = sSql & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then sSql = sSql & " ORDER BY " & sOrderBy
