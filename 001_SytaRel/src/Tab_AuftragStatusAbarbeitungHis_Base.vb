@@ -10,6 +10,8 @@ Public MustInherit Class Tab_AuftragStatusAbarbeitungHis_Base
     Public Property DBGrp As String = ""
     Public Property TableName As String = ""
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property GUID As String = ""
     Public Property Nr As Int32 = 0
     Public Property Status As String = ""
@@ -62,7 +64,9 @@ Public MustInherit Class Tab_AuftragStatusAbarbeitungHis_Base
             Dim sGuid As String = Replace(GUID, "'", "''")
             If dbBeleg.IsMySQL = True Then sGuid = Replace(sGuid, "\", "\\")
             Dim sFilter = "GUID = '" & sGuid & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -91,7 +95,7 @@ Public MustInherit Class Tab_AuftragStatusAbarbeitungHis_Base
                 If Not IsNothing(cn) Then
                     Dim sql As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sql += " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then sql += " ORDER BY " & sOrderBy
@@ -134,7 +138,7 @@ Public MustInherit Class Tab_AuftragStatusAbarbeitungHis_Base
                 If Not IsNothing(cn) Then
                     Dim sql As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sql += " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then sql += " ORDER BY " & sOrderBy
