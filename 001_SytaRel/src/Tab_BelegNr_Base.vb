@@ -12,6 +12,8 @@ Public MustInherit Class Tab_BelegNr_Base
     Public Property DBGrp() As String = "BLGEINST"
     Public Property TableName() As String = "BelegNr"
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property feld As String = ""
     Public Property wert As String = ""
@@ -32,7 +34,9 @@ Public MustInherit Class Tab_BelegNr_Base
             feld = _feld
             ' Single quotes are doubled so the key stays inside the literal: A'B becomes 'A''B'.
             Dim sFilter As String = "feld = '" & Replace(feld, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -45,7 +49,9 @@ Public MustInherit Class Tab_BelegNr_Base
         Try
             feld = _feld
             Dim sFilter As String = "feld = '" & Replace(feld, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -83,9 +89,9 @@ Public MustInherit Class Tab_BelegNr_Base
                     Dim SQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) <> 0 Then
                         ' Every * becomes the SQL wildcard %, so 'RE*' in a LIKE filter becomes
-                        ' 'RE%'. This also rewrites any * inside quoted values, including a key
-                        ' passed through Read.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' 'RE%'. This also rewrites any * inside quoted values, but not the key
+                        ' of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         SQL &= " WHERE " & sFilter
                     End If
 
@@ -140,7 +146,7 @@ Public MustInherit Class Tab_BelegNr_Base
                     If Len(sFilter) <> 0 Then
                         ' Same * to % rewrite as the Access path, with the same effect on quoted
                         ' values.
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         SQL &= " WHERE " & sFilter
                     End If
 
