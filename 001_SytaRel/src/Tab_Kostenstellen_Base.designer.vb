@@ -7,6 +7,8 @@ Public MustInherit Class Tab_Kostenstellen_Base
     Public Property DBGrp As String = "BLGEINST"
     Public Property TableName As String = "Kostenstellen"
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property Kostenstelle As String = ""
     Public Property Beschreibung As String = ""
@@ -28,7 +30,9 @@ Public MustInherit Class Tab_Kostenstellen_Base
 
             Kostenstelle = _Kostenstelle
             sFilter = "Kostenstelle = '" & Replace(Kostenstelle, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch E As Exception
             msgError(E, "")
@@ -41,7 +45,9 @@ Public MustInherit Class Tab_Kostenstellen_Base
         Try
             Kostenstelle = _Kostenstelle
             sFilter = "Kostenstelle = '" & Replace(Kostenstelle, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch E As Exception
             msgError(E, "")
@@ -75,7 +81,7 @@ Public MustInherit Class Tab_Kostenstellen_Base
 
                     sSql = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSql = sSql & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -123,7 +129,7 @@ Public MustInherit Class Tab_Kostenstellen_Base
 
                     sSql = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSql = sSql & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
