@@ -5,6 +5,8 @@ Public MustInherit Class Tab_Maschinen_Base
     Public Property DBGrp As String
     Public Property TableName As String
     Public Property NoMatch As Boolean
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property Nr As String
     Public Property GrpNr As String
     Public Property Maschine As String
@@ -41,7 +43,9 @@ Public MustInherit Class Tab_Maschinen_Base
 
             Nr = _Nr
             Dim sFilter As String = "Nr = '" & Replace(Nr, "'", "''") & "'"
+            bExactKey = True
             Me.ReadByFilter(sFilter, "")
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -54,7 +58,9 @@ Public MustInherit Class Tab_Maschinen_Base
         Try
             Nr = _Nr
             Dim sFilter As String = "Nr = '" & Replace(Nr, "'", "''") & "'"
+            bExactKey = True
             Me.ReadByFilter(sFilter, "")
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -88,7 +94,7 @@ Public MustInherit Class Tab_Maschinen_Base
                 Using conn
                     Dim sCmd As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, vbTextCompare)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, vbTextCompare)
                         sCmd = sCmd & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then sCmd = sCmd & " ORDER BY " & sOrderBy
@@ -128,7 +134,7 @@ Public MustInherit Class Tab_Maschinen_Base
                 Using conn
                     Dim sCmd As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, vbTextCompare)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, vbTextCompare)
                         sCmd = sCmd & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then sCmd = sCmd & " ORDER BY " & sOrderBy
