@@ -5,6 +5,8 @@ Public MustInherit Class Tab_MitarbBuero_Base
     Public Property DBGrp As String = "ADRESSEN"
     Public Property TableName As String = "MitarbBuero"
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property Buero As [String] = ""
     Public Property Bemerkungen As [String] = ""
     Public Property BueroRueckFax As [String] = ""
@@ -30,7 +32,9 @@ Public MustInherit Class Tab_MitarbBuero_Base
             Call modDB.DB_Check_Init(DBGrp)
             Buero = _Buero
             Dim sFilter = "Buero = '" & SqlEscape(Buero) & "'"
+            bExactKey = True
             Call ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
@@ -40,7 +44,9 @@ Public MustInherit Class Tab_MitarbBuero_Base
         Try
             Buero = _Buero
             Dim sFilter = "Buero = '" & SqlEscape(Buero) & "'"
+            bExactKey = True
             Call ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             Call msgError(ex, "")
         End Try
@@ -67,7 +73,7 @@ Public MustInherit Class Tab_MitarbBuero_Base
                 If Not IsNothing(dbConn) Then
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) > 0 Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) > 0 Then
@@ -119,7 +125,7 @@ Public MustInherit Class Tab_MitarbBuero_Base
                 If Not IsNothing(dbConn) Then
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) > 0 Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) > 0 Then
