@@ -8,6 +8,8 @@ Public MustInherit Class Tab_RabattKdnLF_Base
     Public Property DBGrp As String = "MATERIAL"
     Public Property TableName As String = "RabattKdnLF"
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property RabattHptGrp As String = ""
     Public Property LfKennz As String = ""
@@ -29,7 +31,9 @@ Public MustInherit Class Tab_RabattKdnLF_Base
             LfKennz = _LfKennz
 
             Dim cFilter As String = "RabattHptGrp = '" & SqlValue(RabattHptGrp) & "' and LfKennz = '" & SqlValue(LfKennz) & "'"
+            bExactKey = True
             ReadByFilter(cFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -43,7 +47,9 @@ Public MustInherit Class Tab_RabattKdnLF_Base
             LfKennz = _LfKennz
 
             Dim cFilter As String = "RabattHptGrp = '" & SqlValue(RabattHptGrp) & "' and LfKennz = '" & SqlValue(LfKennz) & "'"
+            bExactKey = True
             ReadByFilter(cFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -85,7 +91,7 @@ Public MustInherit Class Tab_RabattKdnLF_Base
                     Dim sqlSelect As String = "SELECT * FROM " & TableName
 
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
 
                         sqlSelect &= " WHERE " & sFilter
                     End If
@@ -134,7 +140,7 @@ Public MustInherit Class Tab_RabattKdnLF_Base
                     Dim sqlSelect As String = "SELECT * FROM " & TableName
 
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
 
                         sqlSelect &= " WHERE " & sFilter
                     End If
