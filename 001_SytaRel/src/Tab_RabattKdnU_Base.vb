@@ -3,6 +3,8 @@ Public MustInherit Class Tab_RabattKdnU_Base
 	Public Property DBGrp As String = "MATERIAL"
 	Public Property TableName As String = "RabattKdnU"
 	Public Property NoMatch As Boolean = False
+	' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+	Private bExactKey As Boolean = False
 	' Fields -----------------------------------------------
 	Public Property RabattHptGrp As String = ""
 	Public Property LfKennz As String = ""
@@ -22,7 +24,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 			LfKennz = _LfKennz
 			RG = _RG
 			strFilter = "RabattHptGrp = '" & SqlText(RabattHptGrp) & "' and LfKennz = '" & SqlText(LfKennz) & "' and RG = '" & SqlText(RG) & "'"
+			bExactKey = True
 			ReadByFilter(strFilter, "")
+			bExactKey = False
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -36,7 +40,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 			LfKennz = _LfKennz
 			RG = _RG
 			strFilter = "RabattHptGrp = '" & SqlText(RabattHptGrp) & "' and LfKennz = '" & SqlText(LfKennz) & "' and RG = '" & SqlText(RG) & "'"
+			bExactKey = True
 			ReadByFilter(strFilter, "")
+			bExactKey = False
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -71,7 +77,7 @@ Public MustInherit Class Tab_RabattKdnU_Base
 				If IsNothing(conn) = False Then
 					Dim sSQL As String = "SELECT * FROM " & TableName
 					If Len(sFilter) Then
-						sFilter = Replace(sFilter, "*", "%")
+						If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
 						sSQL &= " WHERE " & sFilter
 					End If
 					If Len(sOrderBy) Then
@@ -111,7 +117,7 @@ Public MustInherit Class Tab_RabattKdnU_Base
 				If IsNothing(conn) = False Then
 					Dim sSQL As String = "SELECT * FROM " & TableName
 					If Len(sFilter) Then
-						sFilter = Replace(sFilter, "*", "%")
+						If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
 						sSQL &= " WHERE " & sFilter
 					End If
 					If Len(sOrderBy) Then
