@@ -11,6 +11,8 @@ Public MustInherit Class Tab_RabattKdn_Base
   Public Property DBGrp As String = "MATERIAL"
   Public Property TableName As String = "RabattKdn"
   Public Property NoMatch As Boolean = False
+  ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+  Private bExactKey As Boolean = False
   Public Property RabattHptGrp As String = ""
   Public Property Beschreibung As String = ""
   Public Property KzLfBezogen As Boolean = False
@@ -33,7 +35,9 @@ Public MustInherit Class Tab_RabattKdn_Base
       RabattHptGrp = _RabattHptGrp
 
       Dim strFilter As String = "RabattHptGrp = '" & Replace(RabattHptGrp, "'", "''") & "'"
+      bExactKey = True
       ReadByFilter(strFilter, "")
+      bExactKey = False
 
     Catch ex As Exception
       msgError(ex, "")
@@ -56,7 +60,9 @@ Public MustInherit Class Tab_RabattKdn_Base
       RabattHptGrp = _RabattHptGrp
 
       Dim strFilter As String = "RabattHptGrp = '" & Replace(RabattHptGrp, "'", "''") & "'"
+      bExactKey = True
       ReadByFilter(strFilter, "")
+      bExactKey = False
 
     Catch ex As Exception
       msgError(ex, "")
@@ -98,7 +104,7 @@ Public MustInherit Class Tab_RabattKdn_Base
           Dim SQL As String = "SELECT * FROM " & TableName
 
           If Len(sFilter) Then
-            sFilter = Replace(sFilter, "*", "%")
+            If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
             SQL = SQL & " WHERE " & sFilter
           End If
 
@@ -149,7 +155,7 @@ Public MustInherit Class Tab_RabattKdn_Base
           Dim SQL As String = "SELECT * FROM " & TableName
 
           If Len(sFilter) Then
-            sFilter = Replace(sFilter, "*", "%")
+            If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
             SQL = SQL & " WHERE " & sFilter
           End If
 
