@@ -19,6 +19,8 @@ Public MustInherit Class Tab_ws_Log_Base
     ''' them.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property GUID As String = ""
     Public Property DatumZeit As DateTime
     Public Property isErr As Boolean = False
@@ -51,7 +53,9 @@ Public MustInherit Class Tab_ws_Log_Base
 
             GUID = _GUID
             Dim sFilter = "GUID = '" & SqlText(GUID) & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -76,7 +80,9 @@ Public MustInherit Class Tab_ws_Log_Base
         Try
             GUID = _GUID
             Dim sFilter = "GUID = '" & SqlText(GUID) & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -121,9 +127,10 @@ Public MustInherit Class Tab_ws_Log_Base
                     ' clause.
                     If Len(sFilter) Then
                         ' MS-Access mag kein "*" als Wildcard, sondern das "%"
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         ' Every "*" in the filter becomes "%", including one inside a quoted
-                        ' value. Example: Aktion LIKE 'Up*' becomes Aktion LIKE 'Up%'.
+                        ' value but not in the key of Read and New. Example: Aktion LIKE 'Up*'
+                        ' becomes Aktion LIKE 'Up%'.
                         sSQL += " WHERE " + sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -184,7 +191,7 @@ Public MustInherit Class Tab_ws_Log_Base
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
                         ' MS-Access mag kein "*" als Wildcard, sondern das "%"
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         ' The same "*" to "%" replacement applies on MySQL.
                         sSQL += " WHERE " + sFilter
                     End If
