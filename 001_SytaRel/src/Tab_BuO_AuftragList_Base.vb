@@ -68,6 +68,7 @@ Public MustInherit Class Tab_BuO_AuftragList_Base
             If Len(sOrderBy) <> 0 Then SQL &= " ORDER BY " & sOrderBy
 
             bRet = Fill_MySQL_U(SQL)
+            OK = bRet
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -181,6 +182,7 @@ Public MustInherit Class Tab_BuO_AuftragList_Base
             If Len(sOrderBy) <> 0 Then SQL &= " ORDER BY " & sOrderBy
 
             bRet = Fill_Access_U(SQL)
+            OK = bRet
         Catch ex As Exception
             msgError(ex, "")
         End Try
