@@ -70,6 +70,7 @@ Public MustInherit Class Tab_BuO_AuftragPosList_Base
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
             rc = Fill_MySQL_U(SQL)
+            OK = rc
 
         Catch ex As Exception
             modSonst.msgError(ex, "")
@@ -138,6 +139,7 @@ Public MustInherit Class Tab_BuO_AuftragPosList_Base
             If Len(sOrderBy) Then SQL = SQL & " ORDER BY " & sOrderBy
 
             rc = Fill_Access_U(SQL)
+            OK = rc
 
         Catch ex As Exception
             modSonst.msgError(ex, "")
