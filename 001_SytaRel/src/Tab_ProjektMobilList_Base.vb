@@ -57,6 +57,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
             Else
                 Ret = Fill_Access(sFilter, sOrderBy)
             End If
+            OK = Ret
         Catch ex As Exception
             msgError(ex)
         End Try
