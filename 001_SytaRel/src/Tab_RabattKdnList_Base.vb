@@ -57,6 +57,7 @@ Public MustInherit Class Tab_RabattKdnList_Base
       Else
         Erg = Fill_Access(sFilter, sOrderBy)
       End If
+      OK = Erg
     Catch ex As Exception
       msgError(ex, "")
     End Try
