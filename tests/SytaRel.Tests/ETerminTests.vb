@@ -52,6 +52,17 @@ Public Class ETerminTests
     End Sub
 
     <Fact>
+    Public Sub Export_OrderAddressArrivesWhole()
+        Dim id = Vorbereiten("Export 9101 D", 4)
+        Sql("INSERT INTO hw_auftrag.Auftrag(Nr,ObjName1,ObjStraße) VALUES(9104,'Müller & Sohn','Weg 3+4 #2')")
+        Sql("UPDATE KalenderTermine SET Belegart='Auftrag', BelegNr=9104 WHERE ID=@p0", id)
+        Cmd19_eTermin.eTermin_SyncByToken("last", False)
+        Dim a = StandIn("Export 9101 D")
+        Assert.Equal("Müller & Sohn", CStr(a("LastName")))
+        Assert.Equal("Weg 3+4 #2", CStr(a("Street")))
+    End Sub
+
+    <Fact>
     Public Sub ImportByToken_StandInAppointmentComesToEmployeeAndGoesWithIt()
         Vorbereiten()
         Dim d = Date.Today.AddDays(2).ToString("yyyy-MM-dd")

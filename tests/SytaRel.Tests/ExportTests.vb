@@ -35,6 +35,9 @@ Public Class ExportTests
     Public Sub Auftrag_GehtMitPositionenAnDenServer()
         Assert.True(Einlesen())
         Auftrag(7101, 7101)
+        ' a detail status counts by its master status: '10 In Arbeit' belongs to '02 Beauftragt'
+        Sql("PROJEKT", "INSERT INTO StatusAbarbeitung(Status,MasterStatus) SELECT '10 In Arbeit','02 Beauftragt' FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM StatusAbarbeitung WHERE Status='10 In Arbeit')")
+        Sql("AUFTRAG", "UPDATE Auftrag SET StatusAbarbeitung='10 In Arbeit' WHERE Nr=7101")
         Dim id As Integer = Spool("Auftrag", "7101", 7)
         ExportDo(cEinst.dsEinfVar)
         Dim sFile As String = Stand("auftrag", "7", "A7101.json")

@@ -152,6 +152,15 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub ReportFromDevice_IsConfirmedUnderItsNewNumber()
+        Assert.True(Einlesen())
+        Put("auftrag", "M81009-7-1", "{""Auftrag"":[{""AuftragNr"":""M81009-7-1"",""AuftragTyp"":""W"",""NrTempMobil"":""M81009-7-1"",""Kategorie"":""M81009-7-1"",""Datum"":""06.03.2026 00:00:00"",""MitarbNr"":""7"",""Status"":""02"",""AuftragText"":""Therme warten"",""KdnNr"":""10001"",""KdnName1"":""Muster GmbH""}]}")
+        ImpAuf_List()
+        Dim iNr As Integer = CInt(Sql("hw_wartung", "SELECT Nr FROM WaBericht WHERE Kategorie = 'M81009-7-1'"))
+        Assert.True(File.Exists(Path.Combine(Transfer, "1000", "toFirma", "auftrag", "7", "W" & iNr & ".json.abgeholt")))
+    End Sub
+
+    <Fact>
     Public Sub BilledOrderCopiedToInvoice_IsRefusedButConfirmed()
         Assert.True(Einlesen())
         Sql("hw_projekt", "INSERT INTO StatusAbarbeitung(Status,MasterStatus) VALUES('95 abgerechnet','05 Berechnet')")
