@@ -96,7 +96,7 @@ CREATE TABLE IF NOT EXISTS hw_set.ArtSetPos(PosiD INT AUTO_INCREMENT PRIMARY KEY
 CREATE TABLE IF NOT EXISTS hw_set.ArtSetTree(ID INT AUTO_INCREMENT PRIMARY KEY,Nr VARCHAR(50),ParentID INT,Text VARCHAR(50),BildName VARCHAR(40),ParentNr VARCHAR(50));
 CREATE TABLE IF NOT EXISTS hw_set.ArtSetTreeArtSet(NodeID INT,TitelNr VARCHAR(20),Sort INT);
 CREATE DATABASE IF NOT EXISTS hw_angebot;
--- document history (modExport.4 Exp_AuftragU_BelegHis_U): <Belegart>, <Belegart>Titel, <Belegart>Pos
+-- document history (modExport.HistoryAndBuO Exp_AuftragU_BelegHis_U): <Belegart>, <Belegart>Titel, <Belegart>Pos
 CREATE TABLE IF NOT EXISTS hw_angebot.Angebot(Nr INT,ProjektID INT,KundenNr INT,Objekt VARCHAR(50),Datum DATETIME,MitarbNr INT,Vortext TEXT,Vortext2 TEXT,Notiz TEXT);
 CREATE TABLE IF NOT EXISTS hw_angebot.AngebotTitel(TiteliD INT AUTO_INCREMENT PRIMARY KEY,Nr INT);
 CREATE TABLE IF NOT EXISTS hw_angebot.AngebotPos(PosiD INT AUTO_INCREMENT PRIMARY KEY,TiteliD INT,Menge DOUBLE,ME VARCHAR(4),Text TEXT);
