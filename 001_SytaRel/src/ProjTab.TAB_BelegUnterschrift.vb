@@ -16,6 +16,8 @@ Public MustInherit Class Tab_BelegUnterschrift_Base
     ''' Update and DeleteByFilter leave it as it was.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property GUID As String = ""
     Public Property Belegart As String = ""
     Public Property BelegNr As Integer = 0
@@ -46,7 +48,9 @@ Public MustInherit Class Tab_BelegUnterschrift_Base
             ' Backslashes and single quotes are doubled before the value is quoted, so a GUID a'b
             ' becomes the literal 'a''b'.
             Dim sFilter As String = "GUID = '" & Replace(Replace(Me.GUID, "\", "\\"), "'", "''") & "'"
+            bExactKey = True
             Call Me.ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             Call msgError(ex, "")
@@ -63,7 +67,9 @@ Public MustInherit Class Tab_BelegUnterschrift_Base
 
             Me.GUID = _GUID
             Dim sFilter As String = "GUID = '" & Replace(Replace(Me.GUID, "\", "\\"), "'", "''") & "'"
+            bExactKey = True
             Call Me.ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             Call msgError(ex, "")
@@ -115,8 +121,9 @@ Public MustInherit Class Tab_BelegUnterschrift_Base
                     Dim sSQL As String = "SELECT " & "*" & " FROM " & Me.TableName
                     If Len(sFilter) <> 0 Then
                         ' Every asterisk in the filter becomes %, letting callers write * as a
-                        ' LIKE wildcard; an asterisk inside a quoted value is changed too.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' LIKE wildcard; an asterisk inside a quoted value is changed too, but
+                        ' not in the key of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
@@ -178,7 +185,7 @@ Public MustInherit Class Tab_BelegUnterschrift_Base
                 Using dbConn
                     Dim sSQL As String = "SELECT " & "*" & " FROM " & Me.TableName
                     If Len(sFilter) <> 0 Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
