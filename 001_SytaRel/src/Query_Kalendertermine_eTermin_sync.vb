@@ -17,6 +17,8 @@ Public Class Query_Kalendertermine_eTermin_sync
     ''' only here.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     ''' <summary>
     ''' KalID through eTerminExternalID map to the sync table, and ID through LastUpdatedUser map to
@@ -93,7 +95,9 @@ Public Class Query_Kalendertermine_eTermin_sync
                 sValue = Replace(sValue, "\", "\\")
             End If
             Dim sFilter As String = "eTerminID = '" & sValue & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -996,7 +1000,7 @@ Public Class Query_Kalendertermine_eTermin_sync
 
             If Len(sFilter) <> 0 Then
                 'Replace * with Wildcard %
-                sFilter = Replace(sFilter, "*", "%")
+                If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                 sSQL &= " WHERE " & sFilter
             End If
             If Len(sOrderBy) <> 0 Then
