@@ -6,6 +6,8 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
     Public Property TableName As String = "AnlagenMesswerte"
 
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
 
     Public Property MessID As Integer = 0
@@ -160,7 +162,9 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
             GUID = _GUID
             Dim S As String = "GUID = '" & SqlText(GUID) & "'"
 
+            bExactKey = True
             ReadByFilter(S)
+            bExactKey = False
 
         Catch ex As Exception
             Call msgError(ex)
@@ -175,7 +179,9 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
             GUID = _GUID
             Dim S As String = "GUID = '" & SqlText(GUID) & "'"
 
+            bExactKey = True
             ReadByFilter(S)
+            bExactKey = False
 
         Catch ex As Exception
             Call msgError(ex)
@@ -214,7 +220,7 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
                         Dim sql As String = "SELECT * FROM " & TableName
 
                         If Len(sFilter) Then
-                            sFilter = Replace(sFilter, "*", "%")
+                            If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                             sql = sql + " WHERE " + sFilter
                         End If
                         If Len(sOrderBy) Then sql = sql + " ORDER BY " + sOrderBy
@@ -327,7 +333,7 @@ Public MustInherit Class Tab_AnlagenMesswerte_Base
                         Dim sql As String = "SELECT * FROM " & TableName
 
                         If Len(sFilter) Then
-                            sFilter = Replace(sFilter, "*", "%")
+                            If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                             sql = sql + " WHERE " + sFilter
                         End If
                         If Len(sOrderBy) Then sql = sql + " ORDER BY " + sOrderBy
