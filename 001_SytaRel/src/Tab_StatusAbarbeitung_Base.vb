@@ -18,6 +18,8 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
     ''' ReadByFilter return its negation.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property Status As String = ""
     Public Property Beschreibung As String = ""
@@ -48,7 +50,9 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
             ' Single quotes are doubled for the SQL literal, so a status A'B becomes Status =
             ' 'A''B'.
             Dim sFilter As String = "Status = '" & Replace(Me.Status, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -62,7 +66,9 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
             ' other properties keep their earlier values.
             Me.Status = _Status
             Dim sFilter As String = "Status = '" & Replace(Me.Status, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -105,8 +111,9 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                     ' adds WHERE.
                     If Len(sFilter) Then
                         ' Every * becomes %, so Status LIKE 'A*' runs as Status LIKE 'A%'. This
-                        ' applies to the whole text, including asterisks inside quoted values.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' applies to the whole text, including asterisks inside quoted values,
+                        ' but not to the key of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         strSQL &= " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -164,7 +171,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                     ' variant.
                     Dim strSQL As String = "SELECT * FROM " & Me.TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         strSQL &= " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
