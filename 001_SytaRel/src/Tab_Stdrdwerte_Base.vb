@@ -17,6 +17,8 @@ Public MustInherit Class Tab_Stdrdwerte_Base
     ''' variants change it.
     ''' </summary>
     Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Property feld As String = ""
     Property typ As String = ""
     Property Wert As String = ""
@@ -36,7 +38,9 @@ Public MustInherit Class Tab_Stdrdwerte_Base
             ' Doubling quotes keeps the key one SQL literal: it's becomes feld = 'it''s'.
             Dim sFilter As String = "feld = '" & Replace(If(dbDaten.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
 
+            bExactKey = True
             Me.ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -51,7 +55,9 @@ Public MustInherit Class Tab_Stdrdwerte_Base
             feld = _feld
             Dim sFilter As String = "feld = '" & Replace(If(dbDaten.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
 
+            bExactKey = True
             Me.ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -88,8 +94,9 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     ' and an empty one reads the whole table.
                     If Len(sFilter) Then
                         ' Every '*' becomes '%', so feld LIKE 'A*' runs as feld LIKE 'A%'. An
-                        ' asterisk inside a value is turned into a wildcard too.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' asterisk inside a value is turned into a wildcard too, but not in the
+                        ' key of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         statement = statement & " WHERE " & sFilter
 
                     End If
@@ -133,7 +140,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     If Len(sFilter) Then
                         ' Same '*' to '%' mapping as the Access path, so one filter string works
                         ' on both backends.
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         statement = statement & " WHERE " & sFilter
 
                     End If
