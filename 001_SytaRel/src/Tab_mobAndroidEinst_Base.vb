@@ -17,6 +17,8 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
     ''' arrives, so a failed connection or query reads as no match.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property Name As String = ""
     Public Property Wert As String = ""
     Public Property DateiType As String = ""
@@ -42,7 +44,9 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
             Dim sFilter As String = "Name = '" & Replace(Name, "'", "''") & "'"
             ' If no row is found, Name keeps the value passed in and Wert and DateiType stay
             ' empty.
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -55,7 +59,9 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
         Try
             Name = _Name
             Dim sFilter As String = "Name = '" & Replace(Name, "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -92,8 +98,9 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
                     Dim sSQL As String = "SELECT * FROM " & Me.TableName
                     If Len(sFilter) Then
                         ' Callers may use * as the wildcard; it becomes %. This replaces every
-                        ' asterisk in the filter, including ones inside quoted values.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' asterisk in the filter, including ones inside quoted values, but not
+                        ' in the key of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -140,7 +147,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
                     If Len(sFilter) Then
                         ' Same asterisk to percent replacement as on Access, applied to every * in
                         ' the text.
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
