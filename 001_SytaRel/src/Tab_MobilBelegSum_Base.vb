@@ -10,6 +10,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
     Public Property DBGrp As String = "PROJEKT"
     Public Property TableName As String = "MobilBelegSum"
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property Belegart As String = ""
     Public Property Nr As Integer = 0
@@ -35,7 +37,9 @@ Public MustInherit Class Tab_MobilBelegSum_Base
             ' Doubling single quotes keeps the value inside the literal: Belegart "A'B" with Nr 7
             ' gives Belegart = 'A''B' and Nr = 7.
             Dim sFilter As String = "Belegart = '" & Replace(Belegart, "'", "''") & "' and Nr = " & Nr
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -51,7 +55,9 @@ Public MustInherit Class Tab_MobilBelegSum_Base
             Belegart = _Belegart
             Nr = _Nr
             Dim sFilter As String = "Belegart = '" & Replace(Belegart, "'", "''") & "' and Nr = " & Nr
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -86,9 +92,9 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                 If Not IsNothing(conn) Then
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        ' Every *, including one inside a quoted value, becomes %, so a Read with
-                        ' a Belegart containing * looks for a value with % in its place.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        ' Every *, including one inside a quoted value, becomes %, but not in the
+                        ' key of Read and New, so a Belegart containing * is looked up as given.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -131,7 +137,7 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
                         ' Same * to % translation as in the Access read.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
