@@ -350,7 +350,7 @@ Public MustInherit Class Tab_DienstPpt_Base
                     Using command As New OleDb.OleDbCommand(sSQL, conn)
                         command.Parameters.Add("@Wert", OleDb.OleDbType.VarChar).Value = Wert
                         command.Parameters.Add("@Grp", OleDb.OleDbType.VarChar).Value = c_left(Grp, 50)
-                        command.Parameters.Add("@Feld", OleDb.OleDbType.VarChar).Value = Feld
+                        command.Parameters.Add("@Feld", OleDb.OleDbType.VarChar).Value = c_left(Feld, 50)
 
                         Try
                             conn.Open()
@@ -387,7 +387,7 @@ Public MustInherit Class Tab_DienstPpt_Base
                     Using command As New MySqlCommand(sSQL, conn)
                         command.Parameters.AddWithValue("@Wert", Wert)
                         command.Parameters.AddWithValue("@Grp", c_left(Grp, 50))
-                        command.Parameters.AddWithValue("@Feld", Feld)
+                        command.Parameters.AddWithValue("@Feld", c_left(Feld, 50))
 
                         Try
                             conn.Open()
