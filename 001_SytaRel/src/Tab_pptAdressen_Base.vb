@@ -371,7 +371,7 @@ Public MustInherit Class Tab_pptAdressen_Base
                     Dim sSQL As String = "UPDATE " & TableName & " SET  [Value] = ?  WHERE Ppt = ?"
                     Using commSet As New OleDb.OleDbCommand(sSQL, conn)
                         commSet.Parameters.Add("@Value", System.Data.OleDb.OleDbType.VarChar).Value = Value
-                        commSet.Parameters.Add("@Ppt", System.Data.OleDb.OleDbType.VarChar).Value = Ppt
+                        commSet.Parameters.Add("@Ppt", System.Data.OleDb.OleDbType.VarChar).Value = c_left(Ppt, 50)
                         Try
                             conn.Open()
                             ' The number of affected rows is not checked, so an update that
@@ -407,7 +407,7 @@ Public MustInherit Class Tab_pptAdressen_Base
                     Dim sSQL As String = "UPDATE " & TableName & " SET  `Value`=@Value  WHERE Ppt = @Ppt"
                     Using commSet As New MySql.Data.MySqlClient.MySqlCommand(sSQL, conn)
                         commSet.Parameters.AddWithValue("@Value", Value)
-                        commSet.Parameters.AddWithValue("@Ppt", Ppt)
+                        commSet.Parameters.AddWithValue("@Ppt", c_left(Ppt, 50))
                         Try
                             conn.Open()
                             commSet.ExecuteScalar()
