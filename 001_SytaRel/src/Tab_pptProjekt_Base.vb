@@ -268,7 +268,7 @@ Public MustInherit Class Tab_pptProjekt_Base
                     dbCmd.Parameters.Add("@Value", OleDbType.VarChar).Value = Value
                     ' A Nothing key is sent as an empty string. Every row with this key is
                     ' updated. When no row matches, the call still returns True.
-                    dbCmd.Parameters.Add("@Ppt", OleDbType.VarChar).Value = If(Ppt, "")
+                    dbCmd.Parameters.Add("@Ppt", OleDbType.VarChar).Value = c_left(Ppt, 50)
                     Try
                         dbConn.Open()
                         dbCmd.ExecuteScalar()
@@ -298,7 +298,7 @@ Public MustInherit Class Tab_pptProjekt_Base
                     dbCmd.Parameters.AddWithValue("@Value", Value)
                     ' A Nothing key is sent as an empty string. Zero matching rows still returns
                     ' True.
-                    dbCmd.Parameters.AddWithValue("@Ppt", If(Ppt, ""))
+                    dbCmd.Parameters.AddWithValue("@Ppt", c_left(Ppt, 50))
                     Try
                         dbConn.Open()
                         dbCmd.ExecuteScalar()
