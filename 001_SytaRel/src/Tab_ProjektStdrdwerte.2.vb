@@ -461,7 +461,7 @@ Public MustInherit Class Tab_ProjektStdrdwerte_Base
           Using sqlCmd As New OleDbCommand(sSql, dbConn)
             sqlCmd.Parameters.Add("@typ", OleDbType.VarChar).Value = c_left(typ, 50)
             sqlCmd.Parameters.Add("@wert", OleDbType.VarChar).Value = c_left(wert, 50)
-            sqlCmd.Parameters.Add("@feld", OleDbType.VarChar).Value = feld
+            sqlCmd.Parameters.Add("@feld", OleDbType.VarChar).Value = c_left(feld, 50)
             Try
               dbConn.Open()
               sqlCmd.ExecuteScalar()
@@ -494,7 +494,7 @@ Public MustInherit Class Tab_ProjektStdrdwerte_Base
           Using sqlCmd As New MySqlCommand(sSql, dbConn)
             sqlCmd.Parameters.AddWithValue("@typ", c_left(typ, 50))
             sqlCmd.Parameters.AddWithValue("@wert", c_left(wert, 50))
-            sqlCmd.Parameters.AddWithValue("@feld", feld)
+            sqlCmd.Parameters.AddWithValue("@feld", c_left(feld, 50))
             Try
               dbConn.Open()
               sqlCmd.ExecuteScalar()
