@@ -308,9 +308,9 @@ Public MustInherit Class Tab_BelegNr_Base
                     Using cmd As New OleDbCommand(SQL, conn)
                         ' Parameter order must match the placeholders: wert first, then feld.
                         cmd.Parameters.Add("@wert", OleDbType.VarChar).Value = c_left(wert, 50)
-                        ' A Nothing key is sent as an empty string. Unlike wert, the key is not
-                        ' cut to 50 characters.
-                        cmd.Parameters.Add("@feld", OleDbType.VarChar).Value = If(feld, "")
+                        ' A Nothing key is sent as an empty string. Like wert, the key is cut to
+                        ' 50 characters, as Insert stores it.
+                        cmd.Parameters.Add("@feld", OleDbType.VarChar).Value = c_left(feld, 50)
 
                         Try
                             conn.Open()
@@ -349,9 +349,9 @@ Public MustInherit Class Tab_BelegNr_Base
 
                     Using cmd As New MySqlCommand(SQL, conn)
                         cmd.Parameters.AddWithValue("@wert", c_left(wert, 50))
-                        ' A Nothing key is sent as an empty string. The key is not cut to 50
-                        ' characters.
-                        cmd.Parameters.AddWithValue("@feld", If(feld, ""))
+                        ' A Nothing key is sent as an empty string. The key is cut to 50
+                        ' characters, as Insert stores it.
+                        cmd.Parameters.AddWithValue("@feld", c_left(feld, 50))
 
                         Try
                             conn.Open()
