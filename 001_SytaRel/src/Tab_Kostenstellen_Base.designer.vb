@@ -297,7 +297,7 @@ Public MustInherit Class Tab_Kostenstellen_Base
                         dbComm.Parameters.Add("@KzProduktiv", OleDbType.Boolean).Value = KzProduktiv
                         dbComm.Parameters.Add("@BelegdruckAbsenderZeile", OleDbType.VarChar).Value = BelegdruckAbsenderZeile
                         dbComm.Parameters.Add("@BelegdruckKopftext", OleDbType.VarChar).Value = BelegdruckKopftext
-                        dbComm.Parameters.Add("@Kostenstelle", OleDbType.VarChar).Value = If(Kostenstelle, "")
+                        dbComm.Parameters.Add("@Kostenstelle", OleDbType.VarChar).Value = c_left(Kostenstelle, 50)
 
                         Try
                             dbConn.Open()
@@ -339,7 +339,7 @@ Public MustInherit Class Tab_Kostenstellen_Base
                         dbComm.Parameters.AddWithValue("@KzProduktiv", KzProduktiv)
                         dbComm.Parameters.AddWithValue("@BelegdruckAbsenderZeile", BelegdruckAbsenderZeile)
                         dbComm.Parameters.AddWithValue("@BelegdruckKopftext", BelegdruckKopftext)
-                        dbComm.Parameters.AddWithValue("@Kostenstelle", If(Kostenstelle, ""))
+                        dbComm.Parameters.AddWithValue("@Kostenstelle", c_left(Kostenstelle, 50))
 
                         Try
                             dbConn.Open()
