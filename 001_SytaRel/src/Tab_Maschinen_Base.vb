@@ -272,7 +272,7 @@ Public MustInherit Class Tab_Maschinen_Base
                         cmd.Parameters.Add("@Maschine", OleDbType.VarChar).Value = c_left(Maschine, 50)
                         cmd.Parameters.Add("@Beschreibung", OleDbType.VarChar).Value = Beschreibung
                         cmd.Parameters.Add("@Kategorie", OleDbType.VarChar).Value = c_left(Kategorie, 20)
-                        cmd.Parameters.Add("@Nr", OleDbType.VarChar).Value = If(Nr, "")
+                        cmd.Parameters.Add("@Nr", OleDbType.VarChar).Value = c_left(Nr, 20)
                         Try
                             conn.Open()
                             cmd.ExecuteScalar()
@@ -306,7 +306,7 @@ Public MustInherit Class Tab_Maschinen_Base
                         cmd.Parameters.AddWithValue("@Maschine", c_left(Maschine, 50))
                         cmd.Parameters.AddWithValue("@Beschreibung", Beschreibung)
                         cmd.Parameters.AddWithValue("@Kategorie", c_left(Kategorie, 20))
-                        cmd.Parameters.AddWithValue("@Nr", If(Nr, ""))
+                        cmd.Parameters.AddWithValue("@Nr", c_left(Nr, 20))
                         Try
                             conn.Open()
                             cmd.ExecuteScalar()
