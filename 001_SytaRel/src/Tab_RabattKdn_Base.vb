@@ -338,7 +338,7 @@ Public MustInherit Class Tab_RabattKdn_Base
             With cmd.Parameters
               .Add("@Beschreibung", OleDbType.VarChar).Value = Beschreibung
               .Add("@KzLfBezogen", OleDbType.Boolean).Value = KzLfBezogen
-              .Add("@RabattHptGrp", OleDbType.VarChar).Value = RabattHptGrp
+              .Add("@RabattHptGrp", OleDbType.VarChar).Value = c_left(RabattHptGrp, 40)
             End With
             Try
               conn.Open()
@@ -380,7 +380,7 @@ Public MustInherit Class Tab_RabattKdn_Base
           Using cmd As MySqlCommand = New MySqlCommand(SQL, conn)
             cmd.Parameters.AddWithValue("@Beschreibung", Beschreibung)
             cmd.Parameters.AddWithValue("@KzLfBezogen", KzLfBezogen)
-            cmd.Parameters.AddWithValue("@RabattHptGrp", RabattHptGrp)
+            cmd.Parameters.AddWithValue("@RabattHptGrp", c_left(RabattHptGrp, 40))
             Try
               conn.Open()
               cmd.ExecuteScalar()
