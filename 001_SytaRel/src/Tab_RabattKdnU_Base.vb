@@ -251,9 +251,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 						 " WHERE RabattHptGrp = ? and LfKennz = ? and RG = ?"
 					Using cmd As New OleDb.OleDbCommand(sSQL, conn)
 						cmd.Parameters.Add("@KdnRabatt", OleDb.OleDbType.Double).Value = KdnRabatt
-						cmd.Parameters.Add("@RabattHptGrp", OleDb.OleDbType.VarChar).Value = If(RabattHptGrp, "")
-						cmd.Parameters.Add("@LfKennz", OleDb.OleDbType.VarChar).Value = If(LfKennz, "")
-						cmd.Parameters.Add("@RG", OleDb.OleDbType.VarChar).Value = If(RG, "")
+						cmd.Parameters.Add("@RabattHptGrp", OleDb.OleDbType.VarChar).Value = c_left(RabattHptGrp, 40)
+						cmd.Parameters.Add("@LfKennz", OleDb.OleDbType.VarChar).Value = c_left(LfKennz, 4)
+						cmd.Parameters.Add("@RG", OleDb.OleDbType.VarChar).Value = c_left(RG, 6)
 						Try
 							conn.Open()
 							cmd.ExecuteScalar()
@@ -282,9 +282,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 						 " WHERE RabattHptGrp = @RabattHptGrp and LfKennz = @LfKennz and RG = @RG"
 					Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sSQL, conn)
 						cmd.Parameters.AddWithValue("@KdnRabatt", KdnRabatt)
-						cmd.Parameters.AddWithValue("@RabattHptGrp", If(RabattHptGrp, ""))
-						cmd.Parameters.AddWithValue("@LfKennz", If(LfKennz, ""))
-						cmd.Parameters.AddWithValue("@RG", If(RG, ""))
+						cmd.Parameters.AddWithValue("@RabattHptGrp", c_left(RabattHptGrp, 40))
+						cmd.Parameters.AddWithValue("@LfKennz", c_left(LfKennz, 4))
+						cmd.Parameters.AddWithValue("@RG", c_left(RG, 6))
 						Try
 							conn.Open()
 							cmd.ExecuteScalar()
