@@ -307,7 +307,7 @@ Public MustInherit Class Tab_MitarbBuero_Base
                         cmd.Parameters.Add("@KzReTO", OleDbType.Boolean).Value = KzReTO
                         cmd.Parameters.Add("@BuOJVNr", OleDbType.VarChar).Value = c_left(BuOJVNr, 10)
                         cmd.Parameters.Add("@NoTermineAbHeute", OleDbType.Boolean).Value = NoTermineAbHeute
-                        cmd.Parameters.Add("@Buero", OleDbType.VarChar).Value = If(Buero, "")
+                        cmd.Parameters.Add("@Buero", OleDbType.VarChar).Value = c_left(Buero, 50)
                         Try
                             dbConn.Open()
                             cmd.ExecuteScalar()
@@ -350,7 +350,7 @@ Public MustInherit Class Tab_MitarbBuero_Base
                         cmd.Parameters.AddWithValue("@KzReTO", KzReTO) 'KzReTO:bit(null) null
                         cmd.Parameters.AddWithValue("@BuOJVNr", c_left(BuOJVNr, 10)) 'BuOJVNr:nvarchar(10) null
                         cmd.Parameters.AddWithValue("@NoTermineAbHeute", NoTermineAbHeute) 'NoTermineAbHeute:bit(null) null
-                        cmd.Parameters.AddWithValue("@Buero", If(Buero, ""))
+                        cmd.Parameters.AddWithValue("@Buero", c_left(Buero, 50))
                         Try
                             dbConn.Open()
                             cmd.ExecuteScalar()
