@@ -2944,8 +2944,9 @@ Module modImport
                 akt.StatusU = mobStatusHis.StatusU
                 akt.StatusDatumZeit = mobStatusHis.StatusDatumZeit
                 akt.Sachbearbeiter = mobStatusHis.Sachbearbeiter
-                ' LF line breaks from the device are converted to CRLF.
-                akt.StatusBemerkungen = Replace(mobStatusHis.StatusBemerkungen, vbLf, vbCrLf)
+                ' LF line breaks from the device are converted to CRLF; CRLF already there stays
+                ' CRLF instead of becoming CR CR LF.
+                akt.StatusBemerkungen = Replace(Replace(mobStatusHis.StatusBemerkungen, vbCrLf, vbLf), vbLf, vbCrLf)
                 akt.Wiedervorlage = mobStatusHis.Wiedervorlage
                 akt.Kategorie = mobStatusHis.Kategorie
 
