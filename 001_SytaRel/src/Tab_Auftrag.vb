@@ -107,9 +107,9 @@ Public Class Tab_Auftrag
         Dim sFcn As String = "Function Tab_Auftrag.GetNr_byMAuftragNr "
         Dim Nr As Integer = 0
         Try
-            ' Doubled single quotes keep the category inside the SQL literal.
-            Dim Filter As String = "Kategorie = '" & Replace(sKategorie, "'", "''") & "'"
             Dim tabAuftrag As New Tab_Auftrag(sBelegart)
+            ' Doubled single quotes keep the category inside the SQL literal.
+            Dim Filter As String = "Kategorie = '" & Replace(If(tabAuftrag.dbBeleg?.IsMySQL, Replace(sKategorie, "\", "\\"), sKategorie), "'", "''") & "'"
             tabAuftrag.ReadByFilter(Filter, "")
             Nr = tabAuftrag.Nr
 
