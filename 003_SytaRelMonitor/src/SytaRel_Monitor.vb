@@ -66,7 +66,7 @@ Public Class SytaRel_Monitor
         Try
             ' The helper receives the argument "Start" wrapped in double quotes. It must sit
             ' beside this program's executable.
-            Call Process.Start(IO.Path.Combine(ApplicationPath, "SytaRel_StartStop.exe"), """Start""")
+            Call Process.Start(IO.Path.Combine(ApplicationPath, "SytaRel_StartStop.exe"), """Start""")?.Dispose()
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
         End Try
@@ -74,7 +74,7 @@ Public Class SytaRel_Monitor
 
     Private Sub SytaRelBeendenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SytaRelBeendenToolStripMenuItem.Click
         Try
-            Call Process.Start(IO.Path.Combine(ApplicationPath, "SytaRel_StartStop.exe"), """Stop""")
+            Call Process.Start(IO.Path.Combine(ApplicationPath, "SytaRel_StartStop.exe"), """Stop""")?.Dispose()
         Catch ex As Exception
             WriteErrorLog(ex.Message & " " & ex.StackTrace)
         End Try
@@ -83,7 +83,7 @@ Public Class SytaRel_Monitor
     Private Sub FehlerdateiPrüfenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FehlerdateiPrüfenToolStripMenuItem.Click
         Try
             If System.IO.File.Exists(IO.Path.Combine(ApplicationPath, "Error.txt")) = True Then
-                Call Process.Start("notepad.exe", IO.Path.Combine(ApplicationPath, "Error.txt"))
+                Call Process.Start("notepad.exe", IO.Path.Combine(ApplicationPath, "Error.txt"))?.Dispose()
             Else
                 MessageBox.Show("Die Datei " & IO.Path.Combine(ApplicationPath, "Error.txt") & " konnte leider nicht gefunden werden", "ZENDAVIO AndroidWS Service Monitor", MessageBoxButtons.OK)
             End If
@@ -101,7 +101,7 @@ Public Class SytaRel_Monitor
     Private Sub ConfigXMLÖffnenToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ConfigXMLÖffnenToolStripMenuItem.Click
         Try
             If IO.File.Exists(IO.Path.Combine(ApplicationPath, "Config.xml")) = True Then
-                Call Process.Start("notepad.exe", IO.Path.Combine(ApplicationPath, "Config.xml"))
+                Call Process.Start("notepad.exe", IO.Path.Combine(ApplicationPath, "Config.xml"))?.Dispose()
             Else
                 MessageBox.Show("Die Datei " & IO.Path.Combine(ApplicationPath, "Config.xml") & " konnte leider nicht gefunden werden", "ZENDAVIO AndroidWS Service Monitor", MessageBoxButtons.OK)
             End If
