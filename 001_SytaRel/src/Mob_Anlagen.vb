@@ -30,7 +30,7 @@ Public Class Mob_Anlagen
         End Try
     End Sub
     Public Sub New(ByRef row As DataRow)
-        Dim Mydit As String = "Sub Mob_Anlagen.new "
+        Dim sSub As String = "Sub Mob_Anlagen.new "
         Try
             FillFromDataRow(row)
         Catch ex As Exception
@@ -38,7 +38,7 @@ Public Class Mob_Anlagen
         End Try
     End Sub
     Public Sub New(ByRef ds As DataSet)
-        Dim Mydit As String = "Sub Mob_Anlagen.new "
+        Dim sSub As String = "Sub Mob_Anlagen.new "
         Try
             FillFromDataSet(ds)
         Catch ex As Exception
@@ -53,7 +53,7 @@ Public Class Mob_Anlagen
         End Try
     End Sub
     Public Function FillFromDataSet(ByRef ds As DataSet) As Boolean
-        Dim Mydit As String = "Function Mob_Anlagen.FillFromDataSet "
+        Dim sFunc As String = "Function Mob_Anlagen.FillFromDataSet "
         FillOK = False
         Try
             ' A missing Anlagen table yields Nothing here, and the resulting exception is caught
@@ -70,7 +70,7 @@ Public Class Mob_Anlagen
         Return FillOK
     End Function
     Public Function FillFromDataRow(ByRef row As DataRow) As Boolean
-        Dim mydit As String = "Function Mob_Anlagen.FillFromDataRow "
+        Dim sFunc As String = "Function Mob_Anlagen.FillFromDataRow "
         ' Cleared first so a failure midway reports False, although fields assigned before the
         ' failure keep their new values.
         FillOK = False
@@ -93,7 +93,7 @@ Public Class Mob_Anlagen
         Return FillOK
     End Function
     Public Function FillFromJObj(ByRef jObj As JObject) As Boolean
-        Dim mydit As String = "Function Mob_Auftrag.FillFromJObj "
+        Dim sFunc As String = "Function Mob_Auftrag.FillFromJObj "
         FillOK = False
         Try
             AnlGUID = jObj_getStr(jObj, "AnlGUID")

@@ -23,7 +23,7 @@ Public Class Mob_AnlagenDT
         End Try
     End Sub
     Public Function Create_DataTable() As Boolean
-        Dim Mydit As String = "Function MobAnlagenDT.Create "
+        Dim sFunc As String = "Function MobAnlagenDT.Create "
         Create_DataTable = False
         Try
             dt = New DataTable("Anlagen")
@@ -44,7 +44,7 @@ Public Class Mob_AnlagenDT
         End Try
     End Function
     Public Function AddRow(mobAnlagen As Mob_Anlagen) As Boolean
-        Dim mydit As String = "Function MobAnlagenDT.Add "
+        Dim sFunc As String = "Function MobAnlagenDT.Add "
         AddRow = False
         Try
             Dim row As DataRow = dt.NewRow

@@ -18,7 +18,7 @@ Public Class Mob_AnlagenTypenDT
         End Try
     End Sub
     Public Function Create_DataTable() As Boolean
-        Dim Mydit As String = "Function MobAnlagenTypenDT.Create "
+        Dim sFunc As String = "Function MobAnlagenTypenDT.Create "
         Create_DataTable = False
         Try
             dt = New DataTable("AnlagenTypen")
@@ -37,7 +37,7 @@ Public Class Mob_AnlagenTypenDT
         End Try
     End Function
     Public Function AddRow(mobAnlagenTypen As Mob_AnlagenTypen) As Boolean
-        Dim mydit As String = "Function MobAnlagenTypenDT.Add "
+        Dim sFunc As String = "Function MobAnlagenTypenDT.Add "
         AddRow = False
         Try
             Dim row As DataRow = dt.NewRow

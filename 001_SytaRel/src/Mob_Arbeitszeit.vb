@@ -26,7 +26,7 @@ Public Class Mob_Arbeitszeit
         End Try
     End Sub
     Public Function FillFromJObj(ByRef jObj As JObject) As Boolean
-        Dim mydit As String = "Function Mob_Auftrag.FillFromJObj "
+        Dim sFunc As String = "Function Mob_Auftrag.FillFromJObj "
         ' Cleared first so a failure reports False; fields read before the failure keep their
         ' values.
         FillOK = False

@@ -20,7 +20,7 @@ Public Class Mob_ArbeitszeitDT
         End Try
     End Sub
     Public Function Create_DataTable() As Boolean
-        Dim Mydit As String = "Function MobArbeitszeitDT.Create "
+        Dim sFunc As String = "Function MobArbeitszeitDT.Create "
         Create_DataTable = False
         Try
             dt = New DataTable("Arbeitszeit")
@@ -51,7 +51,7 @@ Public Class Mob_ArbeitszeitDT
         End Try
     End Function
     Public Function AddRow(mobArbeitszeit As Mob_Arbeitszeit) As Boolean
-        Dim mydit As String = "Function MobArbeitszeitDT.Add "
+        Dim sFunc As String = "Function MobArbeitszeitDT.Add "
         AddRow = False
         Try
             Dim row As DataRow = dt.NewRow

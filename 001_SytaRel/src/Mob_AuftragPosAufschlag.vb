@@ -44,7 +44,7 @@ Public Class Mob_AuftragPosAufschlag
         Aufschlagsatz = 0
         Aufschlag = 0
 
-        Dim myS As String = "Sub Mob_AuftragPosAufschlag.new "
+        Dim sSub As String = "Sub Mob_AuftragPosAufschlag.new "
         Try
             FillFromDataRow(row)
 
@@ -63,7 +63,7 @@ Public Class Mob_AuftragPosAufschlag
         Aufschlag = 0
 
 
-        Dim myS As String = "Sub Mob_AuftragPosAufschlag.new "
+        Dim sSub As String = "Sub Mob_AuftragPosAufschlag.new "
         Try
             FillFromDataSet(ds)
         Catch ex As Exception
@@ -92,7 +92,7 @@ Public Class Mob_AuftragPosAufschlag
     ''' key keep their new values.
     ''' </summary>
     Public Function FillFromJObj(ByRef jObj As JObject) As Boolean
-        Dim myn As String = "Function Mob_Auftrag.FillFromJObj "
+        Dim sFunc As String = "Function Mob_Auftrag.FillFromJObj "
         FillOK = False
 
         Try
@@ -117,7 +117,7 @@ Public Class Mob_AuftragPosAufschlag
     ''' throws on dt.Rows, is caught, and FillOK is left unchanged.
     ''' </summary>
     Public Function FillFromDataSet(ByRef ds As DataSet) As Boolean
-        Dim myn As String = "Function Mob_AuftragPosAufschlag.FillFromDataSet "
+        Dim sFunc As String = "Function Mob_AuftragPosAufschlag.FillFromDataSet "
         Dim dt As DataTable
         Dim row As DataRow
 
@@ -138,7 +138,7 @@ Public Class Mob_AuftragPosAufschlag
     ''' can be loaded back here.
     ''' </summary>
     Public Function FillFromDataRow(ByRef row As DataRow) As Boolean
-        Dim myn As String = "Function Mob_AuftragPosAufschlag.FillFromDataRow "
+        Dim sFunc As String = "Function Mob_AuftragPosAufschlag.FillFromDataRow "
 
 
         Try
@@ -174,7 +174,7 @@ Public Class Mob_AuftragPosAufschlagDT
     ''' assign them without conversion.
     ''' </summary>
     Public Function Create_DataTable() As Boolean
-        Dim myn As String = "Function MobAuftragPosAufschlagDT.Create "
+        Dim sFunc As String = "Function MobAuftragPosAufschlagDT.Create "
         Dim b As Boolean = False
         Dim row As DataRow
 
@@ -200,7 +200,7 @@ Public Class Mob_AuftragPosAufschlagDT
         Return b
     End Function
     Public Function AddRow(ByVal mobAuftragPosAufschlag As Mob_AuftragPosAufschlag) As Boolean
-        Dim myS As String = "Function MobAuftragPosAufschlagDT.Add "
+        Dim sFunc As String = "Function MobAuftragPosAufschlagDT.Add "
         Dim b As Boolean = False
 
         Dim dtr As DataRow

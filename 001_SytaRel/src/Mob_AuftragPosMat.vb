@@ -73,7 +73,7 @@ Public Class Mob_AuftragPosMat
         Menge = 0
         EK = 0
 
-        Dim myS As String = "Sub Mob_AuftragPosMat.new "
+        Dim sSub As String = "Sub Mob_AuftragPosMat.new "
         Try
             FillFromDataRow(row)
 
@@ -99,7 +99,7 @@ Public Class Mob_AuftragPosMat
         Menge = 0
         EK = 0
 
-        Dim myS As String = "Sub Mob_AuftragPosMat.new "
+        Dim sSub As String = "Sub Mob_AuftragPosMat.new "
         Try
             FillFromDataSet(ds)
         Catch ex As Exception
@@ -136,7 +136,7 @@ Public Class Mob_AuftragPosMat
     ''' key keep their new values.
     ''' </summary>
     Public Function FillFromJObj(ByRef jObj As JObject) As Boolean
-        Dim myn As String = "Function Mob_Auftrag.FillFromJObj "
+        Dim sFunc As String = "Function Mob_Auftrag.FillFromJObj "
         FillOK = False
 
         Try
@@ -170,7 +170,7 @@ Public Class Mob_AuftragPosMat
     ''' table throws on dt.Rows, is caught, and FillOK is left unchanged.
     ''' </summary>
     Public Function FillFromDataSet(ByRef ds As DataSet) As Boolean
-        Dim myn As String = "Function Mob_AuftragPosMat.FillFromDataSet "
+        Dim sFunc As String = "Function Mob_AuftragPosMat.FillFromDataSet "
         Dim dt As DataTable
         Dim row As DataRow
 
@@ -191,7 +191,7 @@ Public Class Mob_AuftragPosMat
     ''' that table can be loaded back here.
     ''' </summary>
     Public Function FillFromDataRow(ByRef row As DataRow) As Boolean
-        Dim myn As String = "Function Mob_AuftragPosMat.FillFromDataRow "
+        Dim sFunc As String = "Function Mob_AuftragPosMat.FillFromDataRow "
 
 
         Try
@@ -237,7 +237,7 @@ Public Class Mob_AuftragPosMatDT
     ''' changed here.
     ''' </summary>
     Public Function Create_DataTable() As Boolean
-        Dim myn As String = "Function MobAuftragPosMatDT.Create "
+        Dim sFunc As String = "Function MobAuftragPosMatDT.Create "
         Dim b As Boolean = False
         Dim row As DataRow
 
@@ -271,7 +271,7 @@ Public Class Mob_AuftragPosMatDT
         Return b
     End Function
     Public Function AddRow(ByVal mobAuftragPosMat As Mob_AuftragPosMat) As Boolean
-        Dim myS As String = "Function MobAuftragPosMatDT.Add "
+        Dim sFunc As String = "Function MobAuftragPosMatDT.Add "
         Dim b As Boolean = False
 
         Dim dtr As DataRow

@@ -23,7 +23,7 @@ Public Class Tab_Anlagen
 
 #Region "CRUDS"
     Public Overloads Function Read(ByVal _AnlID As Integer) As Boolean
-        Dim PB As String = "Function Tab_Anlagen_Base.Read " & _AnlID
+        Dim sFunc As String = "Function Tab_Anlagen_Base.Read " & _AnlID
 
         Try
             ' Errors are passed to msgError and not rethrown. The result comes only from NoMatch.
@@ -36,7 +36,7 @@ Public Class Tab_Anlagen
     End Function 'Read
 
     Overloads Function ReadByFilter(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim PB As String = "Function Tab_Anlagen_Base.ReadByFilter " & sFilter
+        Dim sFunc As String = "Function Tab_Anlagen_Base.ReadByFilter " & sFilter
 
         Try
             MyBase.ReadByFilter(sFilter, sOrderBy)
@@ -48,7 +48,7 @@ Public Class Tab_Anlagen
         Return Not NoMatch
     End Function 'ReadbyFilter
     Public Function ReadByGUID(ByVal sGUID As String) As String
-        Dim PB As String = "Function Tab_Anlagen.ReadByGUID " & sGUID
+        Dim sFunc As String = "Function Tab_Anlagen.ReadByGUID " & sGUID
         Try
             GUID = sGUID
 
@@ -63,7 +63,7 @@ Public Class Tab_Anlagen
         Return Not NoMatch
     End Function 'ReadByGUID
     Overloads Function Insert() As Boolean
-        Dim PB As String = "Function Tab_Anlagen_Base.Insert "
+        Dim sFunc As String = "Function Tab_Anlagen_Base.Insert "
         Dim Ret As Boolean = False
         Try
             ' The array must be copied back into Anl01 to Anl60 before the base insert, or edits
@@ -76,7 +76,7 @@ Public Class Tab_Anlagen
         Return Ret
     End Function 'Insert
     Overloads Function Update() As Boolean
-        Dim PB As String = "Function Tab_Anlagen.Update "
+        Dim sFunc As String = "Function Tab_Anlagen.Update "
         Dim Ret As Boolean = False
         Try
             ' Same order as Insert: copy the array into the fields before the base update.
@@ -93,7 +93,7 @@ Public Class Tab_Anlagen
     ''' Returns an empty string when an exception is raised.
     ''' </summary>
     Shared Function GetGUID(ByVal iAnlID As Integer) As String
-        Dim PB As String = "Function Tab_Anlagen.GetGUID " & iAnlID
+        Dim sFunc As String = "Function Tab_Anlagen.GetGUID " & iAnlID
         Dim Ret As String = ""
         Try
             Dim obj As New Tab_Anlagen(iAnlID)
@@ -107,7 +107,7 @@ Public Class Tab_Anlagen
     ''' Returns 0 when an exception is raised.
     ''' </summary>
     Shared Function GetAnlID(ByVal sGUID As String) As Integer
-        Dim PB As String = "Function Tab_Anlagen.GetID " & sGUID
+        Dim sFunc As String = "Function Tab_Anlagen.GetID " & sGUID
         Dim Ret As Integer = 0
         Try
             Dim obj As New Tab_Anlagen()

@@ -15,7 +15,7 @@ Public MustInherit Class Tab_ArtSetPosList_Base
     '--- Konstruktor
     '
     Public Sub New()
-        Dim msT As String = "Sub Tab_ArtSetPosList.new "
+        Dim sSub As String = "Sub Tab_ArtSetPosList.new "
         '
         Try
             '
@@ -28,7 +28,7 @@ Public MustInherit Class Tab_ArtSetPosList_Base
         '
     End Sub
     Public Sub New(sFilter As String, Optional sOrderBy As String = "")
-        Dim msT As String = "Sub Tab_ArtSetPosList.new " & sFilter
+        Dim sSub As String = "Sub Tab_ArtSetPosList.new " & sFilter
         '
         Try
             '
@@ -47,7 +47,7 @@ Public MustInherit Class Tab_ArtSetPosList_Base
     '--- fill class with filtered values from view
     '
     Public Function Fill(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim msT As String = "Function Tab_ArtSetPosList.Fill "
+        Dim sFunc As String = "Function Tab_ArtSetPosList.Fill "
         Dim bRet As Boolean = False
         '
         Try
@@ -64,7 +64,7 @@ Public MustInherit Class Tab_ArtSetPosList_Base
         Return bRet
     End Function
     Private Function Fill_MySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim msT As String = "Function Tab_ArtSetPosList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_ArtSetPosList.Fill " & sFilter
         Dim bRet As Boolean = False
         '
         Try
@@ -87,7 +87,7 @@ Public MustInherit Class Tab_ArtSetPosList_Base
         Return bRet
     End Function
     Public Function Fill_MySQL_U(SQL As String) As Boolean
-        Dim msT As String = "Function Tab_ArtSetPosList.Fill_U "
+        Dim sFunc As String = "Function Tab_ArtSetPosList.Fill_U "
         Dim bRet As Boolean = False
         '
         Try
@@ -180,7 +180,7 @@ Public MustInherit Class Tab_ArtSetPosList_Base
         Return bRet
     End Function
     Private Function Fill_Access(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim msT As String = "Function Tab_ArtSetPosList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_ArtSetPosList.Fill_Access " & sFilter
         Dim bRet As Boolean = False
         '
         Try
@@ -203,7 +203,7 @@ Public MustInherit Class Tab_ArtSetPosList_Base
         Return bRet
     End Function
     Public Function Fill_Access_U(SQL As String) As Boolean
-        Dim msT As String = "Function Tab_ArtSetPosList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_ArtSetPosList.Fill_Access_U "
         Dim bRet As Boolean = False
         '
         Try

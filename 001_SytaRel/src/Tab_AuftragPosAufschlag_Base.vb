@@ -38,17 +38,17 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
         Call Init(sBelegart)
     End Sub
     Public Sub New(ByVal sBelegart As String, ByVal _PosAufschlagID As Integer)
-        Dim sB As String = "Sub Tab_AuftragPosAufschlag_Base.new " & _PosAufschlagID
+        Dim sSub As String = "Sub Tab_AuftragPosAufschlag_Base.new " & _PosAufschlagID
         Try
             Call Init(sBelegart)
             PosAufschlagID = _PosAufschlagID
             Call Read(PosAufschlagID)
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sSub)
         End Try
     End Sub
     Public Sub Init(sBelegart As String)
-        Dim sB As String = "Sub Tab_Auftrag_Base.Init " & sBelegart
+        Dim sSub As String = "Sub Tab_Auftrag_Base.Init " & sBelegart
         Try
 
             Belegart = sBelegart
@@ -66,7 +66,7 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
             End Select
 
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sSub)
         End Try
     End Sub
 
@@ -74,7 +74,7 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
     '   Read
     ' ---------------------------------------------------------------------------------
     Public Function Read(ByVal _PosAufschlagID As Integer) As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.Read " & _PosAufschlagID
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.Read " & _PosAufschlagID
         Try
 
             PosAufschlagID = _PosAufschlagID
@@ -82,13 +82,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
             Call ReadByFilter(sFilter)
 
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return Not NoMatch
 
     End Function
     Public Function ReadByFilter(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.ReadByFilter " & sFilter
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.ReadByFilter " & sFilter
         Try
             If dbBeleg.IsMySQL Then
                 Call ReadByFilterMySQL(sFilter, sOrderBy)
@@ -97,13 +97,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
             End If
 
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return Not NoMatch
     End Function
 
     Private Function ReadByFilterAccess(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.ReadByFilterAccess " & sFilter
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.ReadByFilterAccess " & sFilter
         Try
 
             NoMatch = True
@@ -140,20 +140,20 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             conn.Close()
 
                         Catch ex As Exception
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return Not NoMatch
 
     End Function
 
     Private Function ReadByFilterMySQL(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.Read " & _PosAufschlagID
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.Read " & _PosAufschlagID
         Try
 
             NoMatch = True
@@ -190,13 +190,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             conn.Close()
 
                         Catch ex As Exception
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return Not NoMatch
 
@@ -207,7 +207,7 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
     '   Insert
     ' ---------------------------------------------------------------------------------
     Public Function Insert() As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.Insert "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.Insert "
         Dim bReturn As Boolean = False
         Try
             If dbBeleg.IsMySQL Then
@@ -216,13 +216,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                 bReturn = InsertAccess()
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
     End Function
 
     Private Function InsertAccess() As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.InsertAccess "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.InsertAccess "
         Dim bReturn As Boolean = False
         Try
             Dim conn = dbBeleg.getConnOleDB
@@ -244,20 +244,20 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             bReturn = True
                         Catch ex As Exception
                             If conn.State Then conn.Close()
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
 
     End Function
 
     Private Function InsertMySQL() As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.InsertMySQL "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.InsertMySQL "
         Dim bReturn As Boolean = False
         Try
             Dim conn = dbBeleg.getConnMySQL
@@ -280,13 +280,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             bReturn = True
                         Catch ex As Exception
                             If conn.State Then conn.Close()
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
 
@@ -296,7 +296,7 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
     '   Update
     ' ---------------------------------------------------------------------------------
     Public Function Update() As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.Update "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.Update "
         Dim bReturn As Boolean = False
         Try
             If dbBeleg.IsMySQL Then
@@ -305,13 +305,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                 bReturn = UpdateAccess()
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
     End Function
 
     Public Function UpdateAccess() As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.Update "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.Update "
         Dim bReturn As Boolean = False
         Try
             Dim conn = dbBeleg.getConnOleDB
@@ -336,20 +336,20 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             bReturn = True
                         Catch ex As Exception
                             If conn.State Then conn.Close()
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
 
     End Function
 
     Private Function UpdateMySQL() As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.Update "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.Update "
         Dim bReturn As Boolean = False
         Try
             Dim conn = dbBeleg.getConnMySQL
@@ -375,13 +375,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             bReturn = True
                         Catch ex As Exception
                             If conn.State Then conn.Close()
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
 
@@ -391,7 +391,7 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
     '   Delete
     ' ---------------------------------------------------------------------------------
     Public Function DeleteByFilter(ByVal sFilter As String) As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.DeleteByFilter "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.DeleteByFilter "
         Dim bReturn As Boolean = False
         Try
             If dbBeleg.IsMySQL Then
@@ -401,14 +401,14 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
             End If
 
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
 
     End Function
 
     Private Function DeleteByFilterAccess(ByVal sFilter As String) As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.DeleteByFilterMySQL "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.DeleteByFilterMySQL "
         Dim bReturn As Boolean = False
         Try
             Dim conn = dbBeleg.getConnOleDB
@@ -424,20 +424,20 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             bReturn = True
                         Catch ex As Exception
                             If conn.State Then conn.Close()
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
 
     End Function
 
     Private Function DeleteByFilterMySQL(ByVal sFilter As String) As Boolean
-        Dim sB As String = "Function Tab_AuftragPosAufschlag.DeleteByFilterAccess "
+        Dim sFunc As String = "Function Tab_AuftragPosAufschlag.DeleteByFilterAccess "
         Dim bReturn As Boolean = False
         Try
             Dim conn = dbBeleg.getConnMySQL
@@ -453,13 +453,13 @@ Public MustInherit Class Tab_AuftragPosAufschlag_Base
                             bReturn = True
                         Catch ex As Exception
                             If conn.State Then conn.Close()
-                            Call msgError(ex, sB)
+                            Call msgError(ex, sFunc)
                         End Try
                     End Using
                 End Using
             End If
         Catch ex As Exception
-            Call msgError(ex, sB)
+            Call msgError(ex, sFunc)
         End Try
         Return bReturn
 

@@ -10,7 +10,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
     Property Items As New List(Of Tab_BelegCopy)
 
     Sub New()
-        Dim StP As String = "Sub Tab_BelegCopyList.new "
+        Dim sSub As String = "Sub Tab_BelegCopyList.new "
         Try
 
             Call DB_Check_Init(DBGrp)
@@ -25,7 +25,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
     ''' empty or only partly filled.
     ''' </summary>
     Sub New(ByVal sFilter As String, Optional ByVal sOrderBy As String = "")
-        Dim StP As String = "Sub Tab_BelegCopyList.new " & sFilter
+        Dim sSub As String = "Sub Tab_BelegCopyList.new " & sFilter
         Try
             Call DB_Check_Init(DBGrp)
 
@@ -37,7 +37,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
     End Sub
 
     Function Fill(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim StP As String = "Function Tab_BelegCopyList.Fill "
+        Dim sFunc As String = "Function Tab_BelegCopyList.Fill "
         Dim rc As Boolean = False
         Try
             ' The backend is chosen on every call, so sFilter and sOrderBy must use syntax the
@@ -54,7 +54,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
     End Function
 
     Private Function Fill_MySQL(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim StP As String = "Function Tab_BelegCopyList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_BelegCopyList.Fill " & sFilter
         Dim rc As Boolean = False
         Try
 
@@ -83,7 +83,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
     ''' fails.
     ''' </summary>
     Public Function Fill_MySQL_U(ByVal SQL As String) As Boolean
-        Dim StP As String = "Function Tab_BelegCopyList.Fill_U "
+        Dim sFunc As String = "Function Tab_BelegCopyList.Fill_U "
         Dim rc As Boolean = False
         Try
             Dim DT As New DataTable
@@ -116,7 +116,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
     End Function
 
     Private Function Fill_Access(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim StP As String = "Function Tab_BelegCopyList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_BelegCopyList.Fill_Access " & sFilter
         Dim rc As Boolean = False
         Try
 
@@ -140,7 +140,7 @@ Public MustInherit Class Tab_BelegCopyList_Base
     ''' Same row mapping as Fill_MySQL_U, over OleDb. Keep both in step when columns change.
     ''' </summary>
     Public Function Fill_Access_U(ByVal SQL As String) As Boolean
-        Dim StP As String = "Function Tab_BelegCopyList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_BelegCopyList.Fill_Access_U "
         Dim rc As Boolean = False
         Try
             Dim DT As New DataTable

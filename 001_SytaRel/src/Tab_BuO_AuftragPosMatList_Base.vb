@@ -6,7 +6,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
     Public Property Items As New List(Of Tab_BuO_AuftragPosMat)
 
     Sub New()
-        Dim sZweig As String = "Sub Tab_BuO_AuftragPosMatList.new "
+        Dim sSub As String = "Sub Tab_BuO_AuftragPosMatList.new "
         Try
             modDB.DB_Check_Init(DBGrp)
         Catch ex As Exception
@@ -14,7 +14,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
         End Try
     End Sub
     Sub New(ByVal sFilter As String, Optional sOrderBy As String = "")
-        Dim sZweig As String = "Sub Tab_BuO_AuftragPosMatList.new " & sFilter
+        Dim sSub As String = "Sub Tab_BuO_AuftragPosMatList.new " & sFilter
         Try
             modDB.DB_Check_Init(DBGrp)
             Call Fill(sFilter, sOrderBy)
@@ -26,7 +26,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
     ''' Alle Tab_BuO_AuftragPosMat-Eintraege abhaengig WHERE holen und in Items ablegen
     ''' </summary>
     Public Function Fill(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sZweig As String = "Function Tab_BuO_AuftragPosMatList.Fill "
+        Dim sFunc As String = "Function Tab_BuO_AuftragPosMatList.Fill "
         Fill = False
 
         Try
@@ -41,7 +41,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
         End Try
     End Function
     Private Function Fill_MySQL(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sZweig As String = "Function Tab_BuO_AuftragPosMatList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_BuO_AuftragPosMatList.Fill " & sFilter
         Fill_MySQL = False
         Try
             OK = False
@@ -56,7 +56,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
         End Try
     End Function
     Public Function Fill_MySQL_U(ByVal SQL As String) As Boolean
-        Dim sZweig As String = "Function Tab_BuO_AuftragPosMatList.Fill_U "
+        Dim sFunc As String = "Function Tab_BuO_AuftragPosMatList.Fill_U "
         Fill_MySQL_U = False
         Try
             Dim MyDataTable As New DataTable
@@ -95,7 +95,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
     End Function
 
     Private Function Fill_Access(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sZweig As String = "Function Tab_BuO_AuftragPosMatList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_BuO_AuftragPosMatList.Fill_Access " & sFilter
         Fill_Access = False
         Try
             OK = False
@@ -110,7 +110,7 @@ Public MustInherit Class Tab_BuO_AuftragPosMatList_Base
         End Try
     End Function
     Public Function Fill_Access_U(ByVal SQL As String) As Boolean
-        Dim sZweig As String = "Function Tab_BuO_AuftragPosMatList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_BuO_AuftragPosMatList.Fill_Access_U "
         Fill_Access_U = False
         Try
             Dim MyDataTable As New DataTable

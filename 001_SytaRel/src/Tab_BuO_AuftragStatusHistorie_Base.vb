@@ -24,7 +24,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Sub
 
   Public Sub New(_ID As Integer)
-    Dim ism As String = "Sub Tab_BuO_AuftragStatusHistorie_Base.new "
+    Dim sSub As String = "Sub Tab_BuO_AuftragStatusHistorie_Base.new "
 
     Try
       modDB.DB_Check_Init(DBGrp)
@@ -41,7 +41,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
 
 
   Public Function Read(_ID As Integer) As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Read "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Read "
 
     Try
       ID = _ID
@@ -55,7 +55,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Public Function ReadByFilter(sFilter As String, Optional sOrderBy As String = "") As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.ReadByFilter " & sFilter
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.ReadByFilter " & sFilter
 
     Try
       If dbAuftrag.IsMySQL Then
@@ -71,7 +71,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Private Function ReadByFilterAccess(sFilter As String, Optional sOrderBy As String = "") As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.ReadByFilterAccess " & sFilter
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.ReadByFilterAccess " & sFilter
 
     Try
       NoMatch = True
@@ -128,7 +128,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Private Function ReadByFilterMySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Read "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Read "
 
     Try
       NoMatch = True
@@ -186,7 +186,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
 
 
   Public Function Insert() As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Insert "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Insert "
     Dim bRet As Boolean = False
 
     Try
@@ -205,7 +205,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Private Function InsertAccess() As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.InsertAccess "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.InsertAccess "
     Dim bRet As Boolean = False
 
     Try
@@ -248,7 +248,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Private Function InsertMySQL() As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.InsertMySQL "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.InsertMySQL "
     Dim bRet As Boolean = False
 
     Try
@@ -293,7 +293,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
 
 
   Public Function Update() As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Update "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Update "
     Dim bRet As Boolean = False
 
     Try
@@ -312,7 +312,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Public Function UpdateAccess() As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Update "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Update "
     Dim bRet As Boolean = False
  
     Try
@@ -358,7 +358,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Private Function UpdateMySQL() As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Update "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.Update "
     Dim bRet As Boolean = False
 
     Try
@@ -404,7 +404,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Public Function DeleteByFilter(sFilter As String) As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.DeleteByFilter "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.DeleteByFilter "
     Dim bRet As Boolean = False
 
     Try
@@ -423,7 +423,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Private Function DeleteByFilterAccess(sFilter As String) As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.DeleteByFilterMySQL "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.DeleteByFilterMySQL "
     Dim bRet As Boolean = False
 
     Try
@@ -457,7 +457,7 @@ Public MustInherit Class Tab_BuO_AuftragStatusHistorie_Base
   End Function
 
   Private Function DeleteByFilterMySQL(sFilter As String) As Boolean
-    Dim ism As String = "Function Tab_BuO_AuftragStatusHistorie_Base.DeleteByFilterAccess "
+    Dim sFunc As String = "Function Tab_BuO_AuftragStatusHistorie_Base.DeleteByFilterAccess "
     Dim bRet As Boolean = False
 
     Try

@@ -15,7 +15,7 @@ Public MustInherit Class Tab_DienstPptList_Base
     Public Property Items As New List(Of Tab_DienstPpt)
 
     Public Sub New()
-        Dim Aw As String = "Sub Tab_DienstPptList.new "
+        Dim sSub As String = "Sub Tab_DienstPptList.new "
         Try
             DB_Check_Init(DBGrp)
 
@@ -25,7 +25,7 @@ Public MustInherit Class Tab_DienstPptList_Base
     End Sub
 
     Public Sub New(ByVal sFilter As String, Optional sOrderBy As String = "")
-        Dim Aw As String = "Sub Tab_DienstPptList.new " & sFilter
+        Dim sSub As String = "Sub Tab_DienstPptList.new " & sFilter
         Try
             DB_Check_Init(DBGrp)
 
@@ -37,7 +37,7 @@ Public MustInherit Class Tab_DienstPptList_Base
     End Sub
 
     Public Function Fill(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPptList.Fill "
+        Dim sFunc As String = "Function Tab_DienstPptList.Fill "
         Fill = False
         Try
             If dbDaten.IsMySQL = True Then
@@ -52,7 +52,7 @@ Public MustInherit Class Tab_DienstPptList_Base
     End Function
 
     Private Function Fill_MySQL(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPptList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_DienstPptList.Fill " & sFilter
         Dim SQL As String
         Fill_MySQL = False
 
@@ -81,7 +81,7 @@ Public MustInherit Class Tab_DienstPptList_Base
     ''' and Grp columns. Rows are appended to Items without clearing it.
     ''' </summary>
     Public Function Fill_MySQL_U(SQL As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPptList.Fill_U "
+        Dim sFunc As String = "Function Tab_DienstPptList.Fill_U "
         Dim DT As DataTable
         Dim dRow As Object
         Dim item As Tab_DienstPpt
@@ -111,7 +111,7 @@ Public MustInherit Class Tab_DienstPptList_Base
     End Function
 
     Private Function Fill_Access(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPptList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_DienstPptList.Fill_Access " & sFilter
         Dim SQL As String
         Fill_Access = False
 
@@ -140,7 +140,7 @@ Public MustInherit Class Tab_DienstPptList_Base
     ''' Grp columns.
     ''' </summary>
     Public Function Fill_Access_U(SQL As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPptList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_DienstPptList.Fill_Access_U "
         Dim DT As DataTable
         Dim dRow As Object
         Dim item As Tab_DienstPpt

@@ -34,7 +34,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' reported, and the properties keep whatever was set before the failure.
     ''' </summary>
     Public Sub New(_Feld As String)
-        Dim Aw As String = "Sub Tab_DienstPpt_Base.new "
+        Dim sSub As String = "Sub Tab_DienstPpt_Base.new "
         Dim sFilter As String
         Try
 
@@ -58,7 +58,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' Returns True when the row exists. Feld keeps _Feld even when nothing is found.
     ''' </summary>
     Public Function Read(_Feld As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Read "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Read "
         Dim sFilter As String
 
         Try
@@ -83,7 +83,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' values themselves. Returns True when at least one row matched.
     ''' </summary>
     Public Function ReadByFilter(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.ReadByFilter " & sFilter
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.ReadByFilter " & sFilter
 
         Try
             If dbDaten.IsMySQL = True Then
@@ -101,7 +101,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function ReadByFilterAccess(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.ReadByFilterAccess " & sFilter
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.ReadByFilterAccess " & sFilter
         Dim sSQL As String
 
 
@@ -158,7 +158,7 @@ Public MustInherit Class Tab_DienstPpt_Base
 
 
     Private Function ReadByFilterMySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Read "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Read "
         Dim sSQL As String
 
         Try
@@ -214,7 +214,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' ran without error.
     ''' </summary>
     Public Function Insert() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Insert "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Insert "
         Insert = False
 
         Try
@@ -230,7 +230,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function InsertAccess() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.InsertAccess "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.InsertAccess "
         Dim sSQL As String
         InsertAccess = False
 
@@ -273,7 +273,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function InsertMySQL() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.InsertMySQL "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.InsertMySQL "
         Dim sSQL As String
         InsertMySQL = False
 
@@ -315,7 +315,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' checked.
     ''' </summary>
     Public Function Update() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Update "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Update "
         Update = False
 
         Try
@@ -335,7 +335,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' IsMySQL says.
     ''' </summary>
     Public Function UpdateAccess() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Update "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Update "
         Dim sSQL As String
         UpdateAccess = False
 
@@ -373,7 +373,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function UpdateMySQL() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Update "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Update "
         Dim sSQL As String
         UpdateMySQL = False
 
@@ -415,7 +415,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' filter leaves nothing after WHERE, so the statement fails and False is returned.
     ''' </summary>
     Public Function DeleteByFilter(sFilter As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.DeleteByFilter "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.DeleteByFilter "
         DeleteByFilter = False
 
         Try
@@ -432,7 +432,7 @@ Public MustInherit Class Tab_DienstPpt_Base
 
 
     Private Function DeleteByFilterAccess(sFilter As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.DeleteByFilterMySQL "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.DeleteByFilterMySQL "
         Dim sSQL As String
         DeleteByFilterAccess = False
 
@@ -464,7 +464,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function DeleteByFilterMySQL(sFilter As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.DeleteByFilterAccess "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.DeleteByFilterAccess "
         Dim sSQL As String
         DeleteByFilterMySQL = False
 

@@ -12,7 +12,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
 
     Public Sub New()
 
-        Dim sFTM = "Sub Tab_KalenderTermineMitarbeiterList.new "
+        Dim sSub = "Sub Tab_KalenderTermineMitarbeiterList.new "
         Try
             DB_Check_Init(DBGrp)
         Catch ex As Exception
@@ -26,7 +26,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
     ''' </summary>
     Public Sub New(sFilter As String, Optional sOrderBy As String = "")
 
-        Dim sFTM = "Sub Tab_KalenderTermineMitarbeiterList.new " & sFilter
+        Dim sSub = "Sub Tab_KalenderTermineMitarbeiterList.new " & sFilter
         Try
 
             DB_Check_Init(DBGrp)
@@ -43,7 +43,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
     ''' </summary>
     Public Function Fill(sFilter As String, Optional sOrderBy As String = "") As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiterList.Fill "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiterList.Fill "
 
         Fill = False
         Try
@@ -60,7 +60,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
     End Function
     Private Function Fill_MySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiterList.Fill " & sFilter
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiterList.Fill " & sFilter
 
         Fill_MySQL = False
         Try
@@ -93,7 +93,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
     ''' </summary>
     Public Function Fill_MySQL_U(SQL As String) As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiterList.Fill_U "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiterList.Fill_U "
 
         Fill_MySQL_U = False
 
@@ -124,7 +124,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
     End Function
     Private Function Fill_Access(sFilter As String, Optional sOrderBy As String = "") As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiterList.Fill_Access " & sFilter
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiterList.Fill_Access " & sFilter
 
         Fill_Access = False
         Try
@@ -155,7 +155,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiterList_Base
     ''' </summary>
     Public Function Fill_Access_U(SQL As String) As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiterList.Fill_Access_U "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiterList.Fill_Access_U "
 
         Fill_Access_U = False
         Try

@@ -32,7 +32,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     Public Sub New(_KalID As Integer, _MitarbeiterNr As Integer)
 
 
-        Dim sFTM = "Sub Tab_KalenderTermineMitarbeiter_Base.new "
+        Dim sSub = "Sub Tab_KalenderTermineMitarbeiter_Base.new "
         Try
 
             DB_Check_Init(DBGrp)
@@ -56,7 +56,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     ''' </summary>
     Public Function Read(_KalID As Integer, _MitarbeiterNr As Integer) As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.Read "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.Read "
 
         Try
 
@@ -80,7 +80,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     ''' </summary>
     Public Function ReadByFilter(sFilter As String, Optional sOrderBy As String = "") As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.ReadByFilter " & sFilter
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.ReadByFilter " & sFilter
 
         Try
             ' Both backend paths fill the same properties and set NoMatch the same way.
@@ -100,7 +100,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
     Private Function ReadByFilterAccess(sFilter As String, Optional sOrderBy As String = "") As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.ReadByFilterAccess " & sFilter
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.ReadByFilterAccess " & sFilter
         Dim SQL As String
         Try
 
@@ -166,7 +166,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
     Private Function ReadByFilterMySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.Read "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.Read "
         Dim SQL As String
         Try
 
@@ -227,7 +227,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     ''' </summary>
     Public Function Insert() As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.Insert "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.Insert "
 
         Insert = False
         Try
@@ -245,7 +245,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
     Private Function InsertAccess() As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.InsertAccess "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.InsertAccess "
 
         InsertAccess = False
         Try
@@ -295,7 +295,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
     Private Function InsertMySQL() As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.InsertMySQL "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.InsertMySQL "
 
         InsertMySQL = False
         Try
@@ -344,7 +344,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     ''' </summary>
     Public Function Update() As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.Update "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.Update "
 
         Update = False
         Try
@@ -362,7 +362,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
     Public Function UpdateAccess() As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.Update "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.Update "
 
         UpdateAccess = False
         Try
@@ -409,7 +409,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     End Function
     Private Function UpdateMySQL() As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.Update "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.Update "
 
         UpdateMySQL = False
         Try
@@ -458,7 +458,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     ''' </summary>
     Public Function DeleteByFilter(sFilter As String) As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.DeleteByFilter "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.DeleteByFilter "
 
         DeleteByFilter = False
         Try
@@ -475,7 +475,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
     End Function
     Private Function DeleteByFilterAccess(sFilter As String) As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.DeleteByFilterMySQL "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.DeleteByFilterMySQL "
 
         DeleteByFilterAccess = False
         Try
@@ -520,7 +520,7 @@ Public MustInherit Class Tab_KalenderTermineMitarbeiter_Base
 
     Private Function DeleteByFilterMySQL(sFilter As String) As Boolean
 
-        Dim sFTM = "Function Tab_KalenderTermineMitarbeiter_Base.DeleteByFilterAccess "
+        Dim sFunc = "Function Tab_KalenderTermineMitarbeiter_Base.DeleteByFilterAccess "
 
         DeleteByFilterMySQL = False
         Try

@@ -7,7 +7,7 @@ Public Class Tab_Kdn
 		MyBase.new(_Nr)
 	End Sub
 	Shared Function GetLohnHptGrp(Nr As Integer) As Integer
-		Dim sFTag As String = "Function Tab_Mitarb.GetLohnGrp " & Nr
+		Dim sFunc As String = "Function Tab_Mitarb.GetLohnGrp " & Nr
 		Dim result As Integer = 0
 		Try
 			Dim mitarbeiter As New Tab_Kdn(Nr)
@@ -34,7 +34,7 @@ Public MustInherit Class Tab_KdnList_Base
 
 	'-----------------------------------------------------------------------------------------------------
 	Sub New()
-		Dim sFTag As String = "Sub Tab_KdnList.new "
+		Dim sSub As String = "Sub Tab_KdnList.new "
 		Try
 			Call DB_Check_Init(DBGrp)
 		Catch ex As Exception
@@ -43,7 +43,7 @@ Public MustInherit Class Tab_KdnList_Base
 	End Sub
 	'-----------------------------------------------------------------------------------------------------
 	Sub New(sFilter As String, Optional sOrderBy As String = "")
-		Dim sFTag As String = "Sub Tab_KdnList.new " & sFilter
+		Dim sSub As String = "Sub Tab_KdnList.new " & sFilter
 		Try
 			Call DB_Check_Init(DBGrp)
 			Call Fill(sFilter, sOrderBy)
@@ -53,7 +53,7 @@ Public MustInherit Class Tab_KdnList_Base
 	End Sub
 	'-----------------------------------------------------------------------------------------------------
 	Function Fill(sFilter As String, Optional sOrderBy As String = "") As Boolean
-		Dim sFTag As String = "Function Tab_KdnList.Fill "
+		Dim sFunc As String = "Function Tab_KdnList.Fill "
 		Dim result As Boolean = False
 		Try
 			If dbAdressen.IsMySQL Then
@@ -68,7 +68,7 @@ Public MustInherit Class Tab_KdnList_Base
 	End Function
 	'-----------------------------------------------------------------------------------------------------
 	Private Function Fill_MySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-		Dim sFTag As String = "Function Tab_KdnList.Fill " & sFilter
+		Dim sFunc As String = "Function Tab_KdnList.Fill " & sFilter
 		Dim result As Boolean = False
 		Try
 			Me.OK = False
@@ -89,7 +89,7 @@ Public MustInherit Class Tab_KdnList_Base
 		Return result
 	End Function
 	Function Fill_MySQL_U(SQL As String) As Boolean
-		Dim sFTag As String = "Function Tab_KdnList.Fill_U "
+		Dim sFunc As String = "Function Tab_KdnList.Fill_U "
 		Dim result As Boolean = False
 
 		Try
@@ -140,7 +140,7 @@ Public MustInherit Class Tab_KdnList_Base
 
 	'--------------------------------------------------------------------------------
 	Private Function Fill_Access(sFilter As String, Optional sOrderBy As String = "") As Boolean
-		Dim sFTag As String = "Function Tab_KdnList.Fill_Access " & sFilter
+		Dim sFunc As String = "Function Tab_KdnList.Fill_Access " & sFilter
 		Dim result As Boolean = False
 		Try
 			Me.OK = False
@@ -162,7 +162,7 @@ Public MustInherit Class Tab_KdnList_Base
 	End Function
 
 	Function Fill_Access_U(SQL As String) As Boolean
-		Dim sFTag As String = "Function Tab_KdnList.Fill_Access_U "
+		Dim sFunc As String = "Function Tab_KdnList.Fill_Access_U "
 		Dim result As Boolean = False
 		Try
 			Dim dt As New DataTable

@@ -6,14 +6,14 @@ Public MustInherit Class Tab_KdnObjList_Base
     Public Property Items As New List(Of Tab_KdnObj)
 
     Public Sub New()
-        Dim sFNr As String = "Sub Tab_KdnObjList.new "
+        Dim sSub As String = "Sub Tab_KdnObjList.new "
         Try
             DB_Check_Init(DBGrp)
         Catch vbEx As Exception : msgError(vbEx, "")
         End Try
     End Sub
     Public Sub New(ByVal sFilter As String, Optional ByVal sOrderBy As String = "")
-        Dim sFNr As String = "Sub Tab_KdnObjList.new " & sFilter
+        Dim sSub As String = "Sub Tab_KdnObjList.new " & sFilter
         Try
             DB_Check_Init(DBGrp)
             Fill(sFilter, sOrderBy)
@@ -21,7 +21,7 @@ Public MustInherit Class Tab_KdnObjList_Base
         End Try
     End Sub
     Public Function Fill(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sFNr As String = "Function Tab_KdnObjList.Fill "
+        Dim sFunc As String = "Function Tab_KdnObjList.Fill "
         Dim bDone As Boolean = False
         Try
             If dbAdressen.IsMySQL Then
@@ -35,7 +35,7 @@ Public MustInherit Class Tab_KdnObjList_Base
     End Function
 
     Private Function Fill_MySQL(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sFNr As String = "Function Tab_KdnObjList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_KdnObjList.Fill " & sFilter
         Dim bDone As Boolean = False
         Try
             OK = False
@@ -52,7 +52,7 @@ Public MustInherit Class Tab_KdnObjList_Base
         Return bDone
     End Function
     Public Function Fill_MySQL_U(ByVal SQL As String) As Boolean
-        Dim sFNr As String = "Function Tab_KdnObjList.Fill_U "
+        Dim sFunc As String = "Function Tab_KdnObjList.Fill_U "
         Dim bDone As Boolean = False
         Try
             Dim dt As New DataTable
@@ -95,7 +95,7 @@ Public MustInherit Class Tab_KdnObjList_Base
         Return bDone
     End Function
     Private Function Fill_Access(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sFNr As String = "Function Tab_KdnObjList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_KdnObjList.Fill_Access " & sFilter
         Dim bDone As Boolean = False
         Try
             OK = False
@@ -112,7 +112,7 @@ Public MustInherit Class Tab_KdnObjList_Base
         Return bDone
     End Function
     Public Function Fill_Access_U(ByVal SQL As String) As Boolean
-        Dim sFNr As String = "Function Tab_KdnObjList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_KdnObjList.Fill_Access_U "
         Dim bDone As Boolean = False
         Try
             Dim dt As New DataTable

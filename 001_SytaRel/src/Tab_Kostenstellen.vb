@@ -10,7 +10,7 @@ Public Class Tab_Kostenstellen
     End Sub
 
     Public Shared Function GetKzProduktiv(ByVal Kostenstelle As String) As Boolean
-        Dim sFF As String = "Function Tab_Kostenstellen.GetKzProduktiv " & Kostenstelle
+        Dim sFunc As String = "Function Tab_Kostenstellen.GetKzProduktiv " & Kostenstelle
         GetKzProduktiv = False
         Try
             Dim ks As New Tab_Kostenstellen(Kostenstelle)

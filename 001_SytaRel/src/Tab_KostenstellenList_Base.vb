@@ -11,7 +11,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
 
     Public Sub New()
 
-        Dim sFF As String = "Sub Tab_KostenstellenList.new "
+        Dim sSub As String = "Sub Tab_KostenstellenList.new "
         Try
             Call DB_Check_Init(Me.DBGrp)
 
@@ -23,7 +23,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
 
     Public Sub New(ByVal sFilter As String, Optional sOrderBy As String = "")
 
-        Dim sFF As String = "Sub Tab_KostenstellenList.new " & sFilter
+        Dim sSub As String = "Sub Tab_KostenstellenList.new " & sFilter
         Try
             Call DB_Check_Init(Me.DBGrp)
             Call Fill(sFilter, sOrderBy)
@@ -34,7 +34,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
     End Sub
 
     Public Function Fill(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sFF As String = "Function Tab_KostenstellenList.Fill "
+        Dim sFunc As String = "Function Tab_KostenstellenList.Fill "
         Fill = False
         Try
             If dbBlgEinst.IsMySQL Then
@@ -54,7 +54,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
     ''' <param name="sOrderBy">Sortierung</param>
     ''' <returns>True wenn es geklappt hat</returns>
     Private Function Fill_MySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sFF As String = "Function Tab_KostenstellenList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_KostenstellenList.Fill " & sFilter
         Fill_MySQL = False
         Try
             Me.OK = False
@@ -74,7 +74,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
     End Function
 
     Public Function Fill_MySQL_U(ByVal SQL As String) As Boolean
-        Dim sFF As String = "Function Tab_KostenstellenList.Fill_U "
+        Dim sFunc As String = "Function Tab_KostenstellenList.Fill_U "
         Fill_MySQL_U = False
         Try
 
@@ -108,7 +108,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
     ''' <param name="sOrderBy">Sortierung</param>
     ''' <returns>True wenn es geklappt hat</returns>
     Private Function Fill_Access(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sFF As String = "Function Tab_KostenstellenList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_KostenstellenList.Fill_Access " & sFilter
         Fill_Access = False
         Try
             Me.OK = False
@@ -128,7 +128,7 @@ Public MustInherit Class Tab_KostenstellenList_Base
     End Function
 
     Public Function Fill_Access_U(ByVal SQL As String) As Boolean
-        Dim sFF As String = "Function Tab_KostenstellenList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_KostenstellenList.Fill_Access_U "
         Fill_Access_U = False
         Try
 

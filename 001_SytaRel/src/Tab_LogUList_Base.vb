@@ -11,7 +11,7 @@ Public MustInherit Class Tab_LogUList_Base
 
 #Region "New"
     Public Sub New(ByVal sFilter As String, Optional ByVal sOrderBy As String = "")
-        Dim sFnAl As String = "Sub Tab_LogUList.new " & sFilter
+        Dim sSub As String = "Sub Tab_LogUList.new " & sFilter
 
         Try
             Call DB_Check_Init(DBGrp)
@@ -25,7 +25,7 @@ Public MustInherit Class Tab_LogUList_Base
 
 #Region "Fill"
     Public Function Fill(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sFnAl As String = "Function Tab_LogUList.Fill "
+        Dim sFunc As String = "Function Tab_LogUList.Fill "
         Dim b As Boolean = False
 
         Try
@@ -45,7 +45,7 @@ Public MustInherit Class Tab_LogUList_Base
 
 #Region "Fill_MySQL"
     Private Function Fill_MySQL(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sFnAl As String = "Function Tab_LogUList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_LogUList.Fill " & sFilter
         Dim b As Boolean = False
 
         Try
@@ -71,7 +71,7 @@ Public MustInherit Class Tab_LogUList_Base
     End Function
 
     Public Function Fill_MySQL_U(ByVal SQL As String) As Boolean
-        Dim sFnAl As String = "Function Tab_LogUList.Fill_U "
+        Dim sFunc As String = "Function Tab_LogUList.Fill_U "
         Dim b As Boolean = False
 
         Try
@@ -105,7 +105,7 @@ Public MustInherit Class Tab_LogUList_Base
 
 #Region "Fill_Access"
     Private Function Fill_Access(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sFnAl As String = "Function Tab_LogUList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_LogUList.Fill_Access " & sFilter
         Dim b As Boolean = False
 
         Try
@@ -131,7 +131,7 @@ Public MustInherit Class Tab_LogUList_Base
     End Function
 
     Public Function Fill_Access_U(ByVal SQL As String) As Boolean
-        Dim sFnAl As String = "Function Tab_LogUList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_LogUList.Fill_Access_U "
         Dim b As Boolean = False
 
         Try

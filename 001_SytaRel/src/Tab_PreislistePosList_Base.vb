@@ -15,7 +15,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
 #Region "Init, Load, ..."
 
     Sub New()
-        Dim myU As String = "Sub Tab_PreislistePosList.new "
+        Dim sSub As String = "Sub Tab_PreislistePosList.new "
 
         Try
 
@@ -27,7 +27,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
 
     End Sub
     Sub New(sFilter As String, Optional sOrderBy As String = "")
-        Dim myU As String = "Sub Tab_PreislistePosList.new " + sFilter
+        Dim sSub As String = "Sub Tab_PreislistePosList.new " + sFilter
 
         Try
             DB_Check_Init(DBGrp)
@@ -40,7 +40,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
     End Sub
 
     Function Fill(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim myU As String = "Function Tab_PreislistePosList.Fill "
+        Dim sFunc As String = "Function Tab_PreislistePosList.Fill "
         Dim bRet As Boolean = False
 
         Try
@@ -63,7 +63,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
 #Region "MySQL / Access"
 
     Private Function Fill_MySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim myU As String = "Function Tab_PreislistePosList.Fill " + sFilter
+        Dim sFunc As String = "Function Tab_PreislistePosList.Fill " + sFilter
         Dim bRet As Boolean = False
 
         Try
@@ -88,7 +88,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
         Return bRet
     End Function
     Function Fill_MySQL_U(SQL As String) As Boolean
-        Dim myU As String = "Function Tab_PreislistePosList.Fill_U "
+        Dim sFunc As String = "Function Tab_PreislistePosList.Fill_U "
         Dim bRet As Boolean = False
         Dim dt As New DataTable
         Dim conn As MySqlConnection
@@ -125,7 +125,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
 
 
     Private Function Fill_Access(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim myU As String = "Function Tab_PreislistePosList.Fill_Access " + sFilter
+        Dim sFunc As String = "Function Tab_PreislistePosList.Fill_Access " + sFilter
         Dim bRet As Boolean = False
 
         Try
@@ -150,7 +150,7 @@ Public MustInherit Class Tab_PreislistePosList_Base
         Return bRet
     End Function
     Function Fill_Access_U(SQL As String) As Boolean
-        Dim myU As String = "Function Tab_PreislistePosList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_PreislistePosList.Fill_Access_U "
         Dim bRet As Boolean = False
         Dim dt As New DataTable
         Dim conn As OleDbConnection

@@ -21,7 +21,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
     Public Property Items As New List(Of Tab_ProjektMobil)
 
     Public Sub New()
-        Dim sID As String = "Sub Tab_ProjektMobilList.new "
+        Dim sSub As String = "Sub Tab_ProjektMobilList.new "
         Try
             DB_Check_Init(DBGrp)
         Catch ex As Exception
@@ -34,7 +34,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
     ''' relying on an exception.
     ''' </summary>
     Public Sub New(sFilter As String, Optional sOrderBy As String = "")
-        Dim sID As String = "Sub Tab_ProjektMobilList.new " & sFilter
+        Dim sSub As String = "Sub Tab_ProjektMobilList.new " & sFilter
         Try
             DB_Check_Init(DBGrp)
             Fill(sFilter, sOrderBy)
@@ -49,7 +49,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
     ''' empty result still returns True with Items empty.
     ''' </summary>
     Public Function Fill(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sID As String = "Function Tab_ProjektMobilList.Fill "
+        Dim sFunc As String = "Function Tab_ProjektMobilList.Fill "
         Dim Ret As Boolean = False
         Try
             If dbProjekt.IsMySQL Then
@@ -69,7 +69,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
     ''' Clears Items first, so each Fill replaces the previous result instead of appending to it.
     ''' </summary>
     Private Function Fill_MySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sID As String = "Function Tab_ProjektMobilList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_ProjektMobilList.Fill " & sFilter
         Dim Ret As Boolean = False
         Try
             OK = False
@@ -92,7 +92,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
     ''' duplicates.
     ''' </summary>
     Public Function Fill_MySQL_U(SQL As String) As Boolean
-        Dim sID As String = "Function Tab_ProjektMobilList.Fill_U "
+        Dim sFunc As String = "Function Tab_ProjektMobilList.Fill_U "
         Dim Ret As Boolean = False
         Try
             Dim DT As New DataTable
@@ -124,7 +124,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
 
 
     Private Function Fill_Access(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim sID As String = "Function Tab_ProjektMobilList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_ProjektMobilList.Fill_Access " & sFilter
         Dim Ret As Boolean = False
         Try
             OK = False
@@ -146,7 +146,7 @@ Public MustInherit Class Tab_ProjektMobilList_Base
     ''' five columns.
     ''' </summary>
     Public Function Fill_Access_U(SQL As String) As Boolean
-        Dim sID As String = "Function Tab_ProjektMobilList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_ProjektMobilList.Fill_Access_U "
         Dim Ret As Boolean = False
         Try
             Dim DT As New DataTable

@@ -28,7 +28,7 @@ Public Class Tab_StatusAbarbeitung
 
     Public Function getStatusByMaster(ByVal sMasterstatus As String) As String
         Dim sFilter As String
-        Dim sORG As String = "Function Tab_StatusAbarbeitung.Read " & sMasterstatus
+        Dim sFunc As String = "Function Tab_StatusAbarbeitung.Read " & sMasterstatus
         Dim sRet As String = ""
 
         Try

@@ -16,7 +16,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
 
     Public Sub New()
 
-        Dim sORG As String = "Sub Tab_StatusAbarbeitungList.new "
+        Dim sSub As String = "Sub Tab_StatusAbarbeitungList.new "
 
         Try
             ' DBGrp's initializer has already run here, so this always prepares the "Projekt"
@@ -30,7 +30,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
     End Sub
 
     Public Sub New(ByVal sFilter As String, Optional ByVal sOrderBy As String = "")
-        Dim sORG As String = "Sub Tab_StatusAbarbeitungList.new " & sFilter
+        Dim sSub As String = "Sub Tab_StatusAbarbeitungList.new " & sFilter
 
         Try
             DB_Check_Init(DBGrp)
@@ -41,7 +41,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
     End Sub
 
     Public Function Fill(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
-        Dim sORG As String = "Function Tab_StatusAbarbeitungList.Fill "
+        Dim sFunc As String = "Function Tab_StatusAbarbeitungList.Fill "
         Dim bResult As Boolean = False
 
         Try
@@ -67,7 +67,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
     ''' </summary>
     Private Function Fill_MySQL(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
         Dim sSQL As String
-        Dim sORG As String = "Function Tab_StatusAbarbeitungList.Fill " & sFilter
+        Dim sFunc As String = "Function Tab_StatusAbarbeitungList.Fill " & sFilter
         Dim bResult As Boolean = False
 
         Try
@@ -106,7 +106,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
     ''' False, keeping the items added so far.
     ''' </summary>
     Public Function Fill_MySQL_U(ByVal SQL As String) As Boolean
-        Dim sORG As String = "Function Tab_StatusAbarbeitungList.Fill_U "
+        Dim sFunc As String = "Function Tab_StatusAbarbeitungList.Fill_U "
         Dim bResult As Boolean = False
         Dim dt As DataTable
         Dim conn As MySql.Data.MySqlClient.MySqlConnection
@@ -148,7 +148,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
 
     Private Function Fill_Access(ByVal sFilter As String, Optional ByVal sOrderBy As String = "") As Boolean
         Dim sSQL As String
-        Dim sORG As String = "Function Tab_StatusAbarbeitungList.Fill_Access " & sFilter
+        Dim sFunc As String = "Function Tab_StatusAbarbeitungList.Fill_Access " & sFilter
         Dim bResult As Boolean = False
 
         Try
@@ -183,7 +183,7 @@ Public MustInherit Class Tab_StatusAbarbeitungList_Base
     ''' Same rules as Fill_MySQL_U: it appends to Items and needs all eight columns in the result.
     ''' </summary>
     Public Function Fill_Access_U(ByVal SQL As String) As Boolean
-        Dim sORG As String = "Function Tab_StatusAbarbeitungList.Fill_Access_U "
+        Dim sFunc As String = "Function Tab_StatusAbarbeitungList.Fill_Access_U "
         Dim bResult As Boolean = False
         Dim dt As DataTable
         Dim conn As OleDbConnection

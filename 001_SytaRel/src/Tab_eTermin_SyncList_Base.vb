@@ -23,7 +23,7 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
 
 #Region "New"
   Public Sub New()
-    Dim sB As String = "Sub Tab_eTermin_SyncList.new "
+    Dim sSub As String = "Sub Tab_eTermin_SyncList.new "
     Try
       Call DB_Check_Init(DBGrp)
     Catch ex As Exception
@@ -35,7 +35,7 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
   ''' exists; check Items afterwards.
   ''' </summary>
   Public Sub New(sFilter As String, Optional sOrderBy As String = "")
-    Dim sB As String = "Sub Tab_eTermin_SyncList.new " & sFilter
+    Dim sSub As String = "Sub Tab_eTermin_SyncList.new " & sFilter
     Try
       Call DB_Check_Init(DBGrp)
       'From DB
@@ -48,7 +48,7 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
 
 #Region "Fill"
   Public Function Fill(sFilter As String, Optional sOrderBy As String = "") As Boolean
-    Dim sB As String = "Function Tab_eTermin_SyncList.Fill "
+    Dim sFunc As String = "Function Tab_eTermin_SyncList.Fill "
     Fill = False
     Try
       ' The backend is chosen on each call, so the same list can load from MySQL or Access.
@@ -64,7 +64,7 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
     End Try
   End Function
   Private Function Fill_MySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-    Dim sB As String = "Function Tab_eTermin_SyncList.Fill " & sFilter
+    Dim sFunc As String = "Function Tab_eTermin_SyncList.Fill " & sFilter
     Fill_MySQL = False
     Try
       OK = False
@@ -96,7 +96,7 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
   ''' Appends to Items without clearing, so calling it directly adds to rows already loaded.
   ''' </summary>
   Public Function Fill_MySQL_U(SQL As String) As Boolean
-    Dim sB As String = "Function Tab_eTermin_SyncList.Fill_U "
+    Dim sFunc As String = "Function Tab_eTermin_SyncList.Fill_U "
     Fill_MySQL_U = False
     Try
       Dim dt As New DataTable
@@ -124,7 +124,7 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
     End Try
   End Function
   Private Function Fill_Access(sFilter As String, Optional sOrderBy As String = "") As Boolean
-    Dim sB As String = "Function Tab_eTermin_SyncList.Fill_Access " & sFilter
+    Dim sFunc As String = "Function Tab_eTermin_SyncList.Fill_Access " & sFilter
     Fill_Access = False
     Try
       OK = False
@@ -152,7 +152,7 @@ Public MustInherit Class Tab_eTermin_SyncList_Base
   ''' Appends like the MySQL version; True only when the query succeeds.
   ''' </summary>
   Public Function Fill_Access_U(SQL As String) As Boolean
-    Dim sB As String = "Function Tab_eTermin_SyncList.Fill_Access_U "
+    Dim sFunc As String = "Function Tab_eTermin_SyncList.Fill_Access_U "
     Fill_Access_U = False
     Try
       Dim dt As New DataTable

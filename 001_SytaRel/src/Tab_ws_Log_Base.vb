@@ -47,7 +47,7 @@ Public MustInherit Class Tab_ws_Log_Base
     ''' object keeps its default values, with GUID set to _GUID.
     ''' </summary>
     Public Sub New(ByVal _GUID As String)
-        Dim Log As String = "Sub Tab_ws_Log_Base.new "
+        Dim sSub As String = "Sub Tab_ws_Log_Base.new "
         Try
             DB_Check_Init(DBGrp)
 
@@ -76,7 +76,7 @@ Public MustInherit Class Tab_ws_Log_Base
     Public Function Read(ByVal _GUID As String) As Boolean
         ' GUID is set before the read, so on no match it holds the requested key while the other
         ' fields keep their old values.
-        Dim Log As String = "Function Tab_ws_Log_Base.Read "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.Read "
         Try
             GUID = _GUID
             Dim sFilter = "GUID = '" & SqlText(GUID) & "'"
@@ -96,7 +96,7 @@ Public MustInherit Class Tab_ws_Log_Base
     ''' the whole table.
     ''' </summary>
     Public Function ReadByFilter(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.ReadByFilter " & sFilter
+        Dim sFunc As String = "Function Tab_ws_Log_Base.ReadByFilter " & sFilter
         Try
             If dbProjekt.IsMySQL Then
                 ReadByFilterMySQL(sFilter, sOrderBy)
@@ -110,7 +110,7 @@ Public MustInherit Class Tab_ws_Log_Base
     End Function
 
     Private Function ReadByFilterAccess(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.ReadByFilterAccess " & sFilter
+        Dim sFunc As String = "Function Tab_ws_Log_Base.ReadByFilterAccess " & sFilter
         Try
             ' Set first, so every early exit reports no match: no connection, an exception, or
             ' zero rows.
@@ -178,7 +178,7 @@ Public MustInherit Class Tab_ws_Log_Base
     End Function
 
     Private Function ReadByFilterMySQL(ByVal sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.Read "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.Read "
         Try
             NoMatch = True
 
@@ -241,7 +241,7 @@ Public MustInherit Class Tab_ws_Log_Base
     Public Function Insert() As Boolean
         ' True only when the INSERT ran without an exception. A failed insert is reported through
         ' msgError, not thrown.
-        Dim Log As String = "Function Tab_ws_Log_Base.Insert "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.Insert "
         Dim bRC As Boolean = False
         Try
             If dbProjekt.IsMySQL Then
@@ -258,7 +258,7 @@ Public MustInherit Class Tab_ws_Log_Base
 
     ' Abspeichern des aktuellen Objektes in der Datenbank
     Private Function InsertAccess() As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.InsertAccess "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.InsertAccess "
         Dim bRC As Boolean = False
         Try
             Dim myOleDbConnection As OleDbConnection = dbProjekt.getConnOleDB()
@@ -310,7 +310,7 @@ Public MustInherit Class Tab_ws_Log_Base
 
     ' Abspeichern des aktuellen Objektes in der Datenbank
     Private Function InsertMySQL() As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.InsertMySQL "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.InsertMySQL "
         Dim bRC As Boolean = False
         Try
             Dim myMySqlConnection As MySqlConnection = dbProjekt.getConnMySQL()
@@ -361,7 +361,7 @@ Public MustInherit Class Tab_ws_Log_Base
     Public Function Update() As Boolean
         ' True means the UPDATE ran, not that a row changed. A GUID with no matching row still
         ' returns True.
-        Dim Log As String = "Function Tab_ws_Log_Base.Update "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.Update "
         Dim bRC As Boolean = False
         Try
             If dbProjekt.IsMySQL Then
@@ -377,7 +377,7 @@ Public MustInherit Class Tab_ws_Log_Base
     End Function
     ' speichert den aktuellen Datensatz 
     Public Function UpdateAccess() As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.Update "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.Update "
         Dim bRC As Boolean = False
         Try
             Dim myOleDbConnection As OleDbConnection = dbProjekt.getConnOleDB()
@@ -428,7 +428,7 @@ Public MustInherit Class Tab_ws_Log_Base
     Private Function UpdateMySQL() As Boolean
         ' Named parameters, so the order of the AddWithValue calls is free. Every @name in the
         ' SQL, including @GUID in the WHERE clause, must be added.
-        Dim Log As String = "Function Tab_ws_Log_Base.Update "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.Update "
         Dim bRC As Boolean = False
         Try
             Dim myMySqlConnection As MySqlConnection = dbProjekt.getConnMySQL()
@@ -477,7 +477,7 @@ Public MustInherit Class Tab_ws_Log_Base
     ''' means the statement ran, not that any rows were deleted.
     ''' </summary>
     Public Function DeleteByFilter(ByVal sFilter As String) As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.DeleteByFilter "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.DeleteByFilter "
         Dim bRC As Boolean = False
         Try
             If dbProjekt.IsMySQL Then
@@ -493,7 +493,7 @@ Public MustInherit Class Tab_ws_Log_Base
     End Function
 
     Private Function DeleteByFilterAccess(ByVal sFilter As String) As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.DeleteByFilterMySQL "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.DeleteByFilterMySQL "
         Dim bRC As Boolean = False
         Try
             Dim myOleDbConnection As OleDbConnection = dbProjekt.getConnOleDB()
@@ -524,7 +524,7 @@ Public MustInherit Class Tab_ws_Log_Base
         Return bRC
     End Function
     Private Function DeleteByFilterMySQL(ByVal sFilter As String) As Boolean
-        Dim Log As String = "Function Tab_ws_Log_Base.DeleteByFilterAccess "
+        Dim sFunc As String = "Function Tab_ws_Log_Base.DeleteByFilterAccess "
         Dim bRC As Boolean = False
         Try
             Dim myMySqlConnection As MySqlConnection = dbProjekt.getConnMySQL()

@@ -15,7 +15,7 @@ Partial Module modExport
     ''' as a success flag.
     ''' </summary>
     Public Function Exp() As Boolean
-        Dim ut13 As String = "Function Export.Exp "
+        Dim sFunc As String = "Function Export.Exp "
         Dim retVal As Boolean = False
         Try
             ' The flag makes a second call during a running pass do nothing. It is cleared at the
@@ -111,7 +111,7 @@ Partial Module modExport
     ''' each one on its own, and a failing change does not stop the rest.
     ''' </summary>
     Public Function Exp_Arbeitszeit() As Boolean
-        Dim utz As String = "Function Export.Exp_Arbeitszeit "
+        Dim sFunc As String = "Function Export.Exp_Arbeitszeit "
         Dim retVal As Boolean = False
         Try
             If cEinst.AndroidEinst_ZeitPlus = True Then
@@ -133,7 +133,7 @@ Partial Module modExport
     ''' Sends one work-time change to every employee in its list, then marks the change as sent.
     ''' </summary>
     Private Function Exp_ArbeitszeitU(ByVal change As Tab_Arbeitsbericht_Changed) As Boolean
-        Dim utz As String = "Function Export.Exp_ArbeitszeitU "
+        Dim sFunc As String = "Function Export.Exp_ArbeitszeitU "
         Dim retVal As Boolean = False
         Try
             Dim ds As New DataSet("Arbeitszeit")
@@ -181,7 +181,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_ArbeitszeitU_addDT(ds As DataSet,
                        ByVal change As Tab_Arbeitsbericht_Changed) As Boolean
-        Dim utz As String = "Function Export.Exp_ArbeitszeitU "
+        Dim sFunc As String = "Function Export.Exp_ArbeitszeitU "
         Dim retVal As Boolean = False
         Try
             Dim zb As New Tab_Arbeitsbericht(change.GUID)
@@ -231,7 +231,7 @@ Partial Module modExport
     ''' returns False with no Sendefehler, so the queue entry is retried.
     ''' </summary>
     Public Function Exp_Auftrag(ByVal spool As Tab_MobilSpool) As Boolean
-        Dim utz As String = "Function Export.Exp_Auftrag " & spool.BelegNr
+        Dim sFunc As String = "Function Export.Exp_Auftrag " & spool.BelegNr
         Dim retVal As Boolean = False
         Try
             Dim ws As New WsAndroid
@@ -319,7 +319,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_AuftragU(jObj As JObject, ByRef auftrag As Tab_Auftrag,
                             kdn As Tab_Kdn, kdnObj As Tab_KdnObj) As Boolean
-        Dim utz As String = "Function Export.Exp_AuftragU "
+        Dim sFunc As String = "Function Export.Exp_AuftragU "
         Dim retVal As Boolean = False
         Try
 
@@ -414,7 +414,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_AuftragU_Titel(ByRef jObj As JObject,
                                    ByRef auftrag As Tab_Auftrag) As Boolean
-        Dim utz As String = "Function Export.Exp_AuftragU_Titel "
+        Dim sFunc As String = "Function Export.Exp_AuftragU_Titel "
         Dim retVal As Boolean = False
         Dim itemChanged As Boolean = False
         Try
@@ -473,7 +473,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_AuftragU_Pos(ByRef jObj As JObject,
                                    ByRef auftrag As Tab_Auftrag) As Boolean
-        Dim utz As String = "Function Export.Exp_AuftragU_Pos "
+        Dim sFunc As String = "Function Export.Exp_AuftragU_Pos "
         Dim retVal As Boolean = False
         Try
             Dim filter As String = "Nr = " & auftrag.Nr
