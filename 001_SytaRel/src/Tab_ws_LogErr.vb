@@ -13,23 +13,23 @@ Public Class Tab_ws_LogErr
     ''' </summary>
     Public Shared Sub test_Insert()
         Try
-            Dim tab100 As New Tab_ws_LogErr()
-            tab100.Aktion = "Test"
-            tab100.DatumZeit = Now
-            tab100.Insert()
+            Dim tab As New Tab_ws_LogErr()
+            tab.Aktion = "Test"
+            tab.DatumZeit = Now
+            tab.Insert()
         Catch ex As Exception
             'DDD: nix
         End Try
     End Sub
     Public Shared Sub test_Update()
         Try
-            Dim tab100 As New Tab_ws_LogErr()
+            Dim tab As New Tab_ws_LogErr()
             ' Writes only when the fixed ID filter finds a row; otherwise nothing is updated.
-            tab100.ReadByFilter("ID = 144", "")
-            If tab100.NoMatch = False Then
-                tab100.Aktion = "Test"
-                tab100.DatumZeit = Now
-                tab100.Update()
+            tab.ReadByFilter("ID = 144", "")
+            If tab.NoMatch = False Then
+                tab.Aktion = "Test"
+                tab.DatumZeit = Now
+                tab.Update()
             End If
         Catch ex As Exception
             'DDD: nix
@@ -38,9 +38,9 @@ Public Class Tab_ws_LogErr
     Public Shared Function test_Read() As String
         Dim Antw As String = ""
         Try
-            Dim tab100 As New Tab_ws_LogErr()
-            tab100.ReadByFilter("ID = 144", "")
-            Antw = tab100.ZusatzInfo
+            Dim tab As New Tab_ws_LogErr()
+            tab.ReadByFilter("ID = 144", "")
+            Antw = tab.ZusatzInfo
         Catch ex As Exception
             'DDD: nix
         End Try

@@ -173,8 +173,8 @@ Module modAf
         On Error Resume Next
 
         Dim Culture As CultureInfo = System.Globalization.CultureInfo.InvariantCulture
-        Dim schannungRet As Date? = New Date(1899, 12, 30, d.Hour, d.Minute, d.Second)
-        Return schannungRet
+        Dim dRet As Date? = New Date(1899, 12, 30, d.Hour, d.Minute, d.Second)
+        Return dRet
 
     End Function
     ''' <summary>
@@ -286,15 +286,15 @@ Module modAf
 
 
         Dim Culture As CultureInfo = System.Globalization.CultureInfo.InvariantCulture
-        Dim schannungRet As Date?
+        Dim dRet As Date?
 
         If Not IsDBNull(obj) Then
-            schannungRet = DateTime.ParseExact(obj.ToString, "dd.MM.yyyy HH:mm:ss", Culture)
-            Dim schannung As Date = schannungRet
-            schannung = New Date(1899, 12, 30, schannung.Hour, schannung.Minute, schannung.Second)
-            schannungRet = schannung
+            dRet = DateTime.ParseExact(obj.ToString, "dd.MM.yyyy HH:mm:ss", Culture)
+            Dim dZeit As Date = dRet
+            dZeit = New Date(1899, 12, 30, dZeit.Hour, dZeit.Minute, dZeit.Second)
+            dRet = dZeit
         End If
-        Return schannungRet
+        Return dRet
     End Function
 
     ''' <summary>
@@ -306,13 +306,13 @@ Module modAf
         On Error Resume Next
 
         Dim Culture As CultureInfo = System.Globalization.CultureInfo.InvariantCulture
-        Dim schannungRet As Date?
+        Dim dRet As Date?
         If Not IsDBNull(obj) Then
-            Dim schannung As Date = DateTime.ParseExact(obj.ToString, "dd.MM.yyyy HH:mm:ss", Culture)
-            Dim schannung2 As Date = schannung.ToShortDateString
-            schannungRet = schannung2
+            Dim dZeit As Date = DateTime.ParseExact(obj.ToString, "dd.MM.yyyy HH:mm:ss", Culture)
+            Dim dDatum As Date = dZeit.ToShortDateString
+            dRet = dDatum
         End If
-        Return schannungRet
+        Return dRet
     End Function
 
     ''' <summary>
@@ -1313,18 +1313,18 @@ L1:
         On Error Resume Next
 
 
-        Dim rsttr As String
+        Dim sRet As String
 
-        rsttr = RTrim(s)
+        sRet = RTrim(s)
 
-        Do While Right(rsttr, 2) = vbLf & vbCr
-            rsttr = Left(rsttr, Len(rsttr) - 2)
+        Do While Right(sRet, 2) = vbLf & vbCr
+            sRet = Left(sRet, Len(sRet) - 2)
         Loop
-        Do While Right(rsttr, 2) = vbCr & vbLf
-            rsttr = Left(rsttr, Len(rsttr) - 2)
+        Do While Right(sRet, 2) = vbCr & vbLf
+            sRet = Left(sRet, Len(sRet) - 2)
         Loop
 
-        Return rsttr
+        Return sRet
 
     End Function
     Function str_Entschluesseln(s As String, sKey As String) As String

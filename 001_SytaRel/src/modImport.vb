@@ -2849,7 +2849,6 @@ Module modImport
         Try
 
 
-            Dim dnkl As String = ""
 
             If auftrag.IsProjekt Then
                 iTitelID = Tab_AuftragTitel.GetTitelID_ByTitelBez(auftrag.Belegart, auftrag.Nr, "Neue Mobilpositionen")
