@@ -90,6 +90,21 @@ Public Class ExportTests
     End Sub
 
     <Fact>
+    Public Sub Arbeitszeitaenderung_BleibtZuSendenBisSieAnkommt()
+        Const sZuSenden As String = "SELECT ZuSenden FROM Arbeitsbericht_Changed WHERE GUID='a1b2c3d4-7601-4000-8000-000000007601'"
+        Assert.True(Einlesen())
+        Sql("ARBEIT", "INSERT INTO Arbeitsbericht_Changed(GUID,Deleted,Zeitpunkt,ZuSenden,MitarbeiterListe) VALUES('a1b2c3d4-7601-4000-8000-000000007601',1,NOW(),1,'7')")
+        cEinst.AndroidEinst_ZeitPlus = True
+        cEinst.Ws_URL = "http://127.0.0.1:1/TransferService.svc" ' nothing listens there
+        ExportDo(cEinst.dsEinfVar)
+        Assert.True(CBool(Sql("ARBEIT", sZuSenden)))
+        Assert.True(Einlesen())
+        cEinst.AndroidEinst_ZeitPlus = True
+        ExportDo(cEinst.dsEinfVar)
+        Assert.False(CBool(Sql("ARBEIT", sZuSenden)))
+    End Sub
+
+    <Fact>
     Public Sub UnlesbaresDokumentUndFehlerhafteStammdaten_BehaltenIhrenSendefehler()
         Assert.True(Einlesen())
         Sql("BRIEFE", "INSERT INTO DokumentDateien(DateiNr,DateiBez,DateiName,Belegart,BelegNr) VALUES('D7401','Foto','fehlt7401.jpg','Auftrag',7401)")
