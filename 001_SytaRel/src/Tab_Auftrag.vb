@@ -107,9 +107,9 @@ Public Class Tab_Auftrag
         Dim sFcn As String = "Function Tab_Auftrag.GetNr_byMAuftragNr "
         Dim Nr As Integer = 0
         Try
-            ' Doubled single quotes keep the category inside the SQL literal.
-            Dim Filter As String = "Kategorie = '" & Replace(sKategorie, "'", "''") & "'"
             Dim tabAuftrag As New Tab_Auftrag(sBelegart)
+            ' Doubled single quotes keep the category inside the SQL literal.
+            Dim Filter As String = "Kategorie = '" & Replace(If(tabAuftrag.dbBeleg?.IsMySQL, Replace(sKategorie, "\", "\\"), sKategorie), "'", "''") & "'"
             tabAuftrag.ReadByFilter(Filter, "")
             Nr = tabAuftrag.Nr
 
@@ -130,7 +130,7 @@ Public Class Tab_Auftrag
             Dim Auftrag As New Tab_Auftrag(Belegart, Nr)
             If Not Auftrag.NoMatch Then
                 Auftrag.Status = Status
-                Auftrag.Update()
+                If Auftrag.Update() Then Nr_Upd = Auftrag.Nr
             End If
         Catch ex As Exception
             msgError(ex, "")
@@ -140,7 +140,7 @@ Public Class Tab_Auftrag
     End Function
 
     ''' <summary>
-    ''' Dispatches on the backend. Any error is swallowed and the result is 0.
+    ''' Dispatches on the backend. Any error is logged and the result is 0.
     ''' </summary>
     Public Shared Function GetCount(ByVal Belegart As String, ByVal BelegNr As String) As Long
         Dim res As Long = 0
@@ -154,6 +154,7 @@ Public Class Tab_Auftrag
                 res = tabAuftrag.GetCount_Access(BelegNr)
             End If
         Catch ex As Exception
+            msgError(ex, "")
         End Try
 
         Return res

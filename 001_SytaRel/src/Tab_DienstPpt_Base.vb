@@ -20,6 +20,9 @@ Public MustInherit Class Tab_DienstPpt_Base
     Public Property Wert As String = ""
     Public Property Grp As String = ""
 
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
+
     Public Sub New()
         DB_Check_Init(DBGrp)
 
@@ -31,7 +34,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' reported, and the properties keep whatever was set before the failure.
     ''' </summary>
     Public Sub New(_Feld As String)
-        Dim Aw As String = "Sub Tab_DienstPpt_Base.new "
+        Dim sSub As String = "Sub Tab_DienstPpt_Base.new "
         Dim sFilter As String
         Try
 
@@ -41,8 +44,10 @@ Public MustInherit Class Tab_DienstPpt_Base
 
             ' Single quotes are doubled so the key stays one SQL literal, e.g. it's becomes
             ' Feld = 'it''s'.
-            sFilter = "Feld = '" & Replace(Feld, "'", "''") & "'"
+            sFilter = "Feld = '" & Replace(If(dbDaten.IsMySQL, Replace(Feld, "\", "\\"), Feld), "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex)
             Exit Sub
@@ -53,14 +58,16 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' Returns True when the row exists. Feld keeps _Feld even when nothing is found.
     ''' </summary>
     Public Function Read(_Feld As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Read "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Read "
         Dim sFilter As String
 
         Try
             Feld = _Feld
 
-            sFilter = "Feld = '" & Replace(Feld, "'", "''") & "'"
+            sFilter = "Feld = '" & Replace(If(dbDaten.IsMySQL, Replace(Feld, "\", "\\"), Feld), "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter)
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex)
@@ -76,7 +83,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' values themselves. Returns True when at least one row matched.
     ''' </summary>
     Public Function ReadByFilter(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.ReadByFilter " & sFilter
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.ReadByFilter " & sFilter
 
         Try
             If dbDaten.IsMySQL = True Then
@@ -94,7 +101,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function ReadByFilterAccess(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.ReadByFilterAccess " & sFilter
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.ReadByFilterAccess " & sFilter
         Dim sSQL As String
 
 
@@ -111,8 +118,8 @@ Public MustInherit Class Tab_DienstPpt_Base
                     If Len(sFilter) <> 0 Then
                         ' Every * becomes %, the wildcard OLE DB expects in LIKE, e.g. Feld
                         ' LIKE 'Mail*' becomes Feld LIKE 'Mail%'. A literal * inside a value
-                        ' is rewritten as well.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        ' is rewritten as well, except when New or Read looks up a key.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
@@ -151,7 +158,7 @@ Public MustInherit Class Tab_DienstPpt_Base
 
 
     Private Function ReadByFilterMySQL(sFilter As String, Optional sOrderBy As String = "") As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Read "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Read "
         Dim sSQL As String
 
         Try
@@ -165,7 +172,7 @@ Public MustInherit Class Tab_DienstPpt_Base
                     If Len(sFilter) <> 0 Then
                         ' Same * to % rewrite as the OLE DB path, so one filter string works
                         ' on both databases.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) <> 0 Then
@@ -207,7 +214,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' ran without error.
     ''' </summary>
     Public Function Insert() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Insert "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Insert "
         Insert = False
 
         Try
@@ -223,7 +230,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function InsertAccess() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.InsertAccess "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.InsertAccess "
         Dim sSQL As String
         InsertAccess = False
 
@@ -266,7 +273,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function InsertMySQL() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.InsertMySQL "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.InsertMySQL "
         Dim sSQL As String
         InsertMySQL = False
 
@@ -308,7 +315,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' checked.
     ''' </summary>
     Public Function Update() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Update "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Update "
         Update = False
 
         Try
@@ -328,7 +335,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' IsMySQL says.
     ''' </summary>
     Public Function UpdateAccess() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Update "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Update "
         Dim sSQL As String
         UpdateAccess = False
 
@@ -343,7 +350,7 @@ Public MustInherit Class Tab_DienstPpt_Base
                     Using command As New OleDb.OleDbCommand(sSQL, conn)
                         command.Parameters.Add("@Wert", OleDb.OleDbType.VarChar).Value = Wert
                         command.Parameters.Add("@Grp", OleDb.OleDbType.VarChar).Value = c_left(Grp, 50)
-                        command.Parameters.Add("@Feld", OleDb.OleDbType.VarChar).Value = Feld
+                        command.Parameters.Add("@Feld", OleDb.OleDbType.VarChar).Value = c_left(Feld, 50)
 
                         Try
                             conn.Open()
@@ -366,7 +373,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function UpdateMySQL() As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.Update "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.Update "
         Dim sSQL As String
         UpdateMySQL = False
 
@@ -380,7 +387,7 @@ Public MustInherit Class Tab_DienstPpt_Base
                     Using command As New MySqlCommand(sSQL, conn)
                         command.Parameters.AddWithValue("@Wert", Wert)
                         command.Parameters.AddWithValue("@Grp", c_left(Grp, 50))
-                        command.Parameters.AddWithValue("@Feld", Feld)
+                        command.Parameters.AddWithValue("@Feld", c_left(Feld, 50))
 
                         Try
                             conn.Open()
@@ -408,7 +415,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     ''' filter leaves nothing after WHERE, so the statement fails and False is returned.
     ''' </summary>
     Public Function DeleteByFilter(sFilter As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.DeleteByFilter "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.DeleteByFilter "
         DeleteByFilter = False
 
         Try
@@ -425,7 +432,7 @@ Public MustInherit Class Tab_DienstPpt_Base
 
 
     Private Function DeleteByFilterAccess(sFilter As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.DeleteByFilterMySQL "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.DeleteByFilterMySQL "
         Dim sSQL As String
         DeleteByFilterAccess = False
 
@@ -457,7 +464,7 @@ Public MustInherit Class Tab_DienstPpt_Base
     End Function
 
     Private Function DeleteByFilterMySQL(sFilter As String) As Boolean
-        Dim Aw As String = "Function Tab_DienstPpt_Base.DeleteByFilterAccess "
+        Dim sFunc As String = "Function Tab_DienstPpt_Base.DeleteByFilterAccess "
         Dim sSQL As String
         DeleteByFilterMySQL = False
 

@@ -10,9 +10,14 @@ Public MustInherit Class Tab_MobilBelegSum_Base
     Public Property DBGrp As String = "PROJEKT"
     Public Property TableName As String = "MobilBelegSum"
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property Belegart As String = ""
     Public Property Nr As Integer = 0
+
+    Private _KeyBelegart As String = Nothing
+    Private _KeyNr As Integer = 0
 
     Public Sub New()
         '0-Nothing
@@ -31,8 +36,10 @@ Public MustInherit Class Tab_MobilBelegSum_Base
             Nr = _Nr
             ' Doubling single quotes keeps the value inside the literal: Belegart "A'B" with Nr 7
             ' gives Belegart = 'A''B' and Nr = 7.
-            Dim sFilter As String = "Belegart = '" & Replace(Belegart, "'", "''") & "' and Nr = " & Nr
+            Dim sFilter As String = "Belegart = '" & Replace(If(dbProjekt.IsMySQL, Replace(Belegart, "\", "\\"), Belegart), "'", "''") & "' and Nr = " & Nr
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -47,8 +54,10 @@ Public MustInherit Class Tab_MobilBelegSum_Base
         Try
             Belegart = _Belegart
             Nr = _Nr
-            Dim sFilter As String = "Belegart = '" & Replace(Belegart, "'", "''") & "' and Nr = " & Nr
+            Dim sFilter As String = "Belegart = '" & Replace(If(dbProjekt.IsMySQL, Replace(Belegart, "\", "\\"), Belegart), "'", "''") & "' and Nr = " & Nr
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -77,14 +86,15 @@ Public MustInherit Class Tab_MobilBelegSum_Base
             ' Set before any work so that a missing connection, a failed query or an empty result
             ' all leave NoMatch True.
             NoMatch = True
+            _KeyBelegart = Nothing
             ' Each call gets its own connection and disposes it at the end of the Using block.
             Using conn As OleDbConnection = dbProjekt.getConnOleDB()
                 If Not IsNothing(conn) Then
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
-                        ' Every *, including one inside a quoted value, becomes %, so a Read with
-                        ' a Belegart containing * looks for a value with % in its place.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        ' Every *, including one inside a quoted value, becomes %, but not in the
+                        ' key of Read and New, so a Belegart containing * is looked up as given.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -99,6 +109,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             While DR.Read()
                                 Belegart = col_Str(DR, "Belegart", 0)
                                 Nr = col_int(DR, "Nr")
+                                _KeyBelegart = Belegart
+                                _KeyNr = Nr
                                 NoMatch = False
                                 Exit While
                             End While
@@ -119,12 +131,13 @@ Public MustInherit Class Tab_MobilBelegSum_Base
         Const cFun As String = "Function Tab_MobilBelegSum_Base.Read "
         Try
             NoMatch = True
+            _KeyBelegart = Nothing
             Using conn As MySqlConnection = dbProjekt.getConnMySQL()
                 If Not IsNothing(conn) Then
                     Dim sSQL As String = "SELECT * FROM " & TableName
                     If Len(sFilter) Then
                         ' Same * to % translation as in the Access read.
-                        sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%", 1, -1, CompareMethod.Text)
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -139,6 +152,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             While DR.Read()
                                 Belegart = col_Str(DR, "Belegart", 0)
                                 Nr = col_int(DR, "Nr")
+                                _KeyBelegart = Belegart
+                                _KeyNr = Nr
                                 NoMatch = False
                                 Exit While
                             End While
@@ -191,6 +206,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             ' True means the statement ran without an error; it does not report
                             ' how many rows were written.
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             ' ConnectionState.Closed is 0, so the implicit Boolean is True for any
                             ' other state and the close runs only when the connection is not
@@ -226,6 +243,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             command.ExecuteScalar()
                             conn.Close()
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             If conn.State Then conn.Close()
                             msgError(ex, "")
@@ -268,8 +287,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                     Using command As OleDbCommand = New OleDbCommand(SQL, conn)
                         command.Parameters.Add("@Belegart", OleDbType.VarChar).Value = c_left(Belegart, 50)
                         command.Parameters.Add("@Nr", OleDbType.Integer).Value = Nr
-                        command.Parameters.Add("@wBelegart", OleDbType.VarChar).Value = If(Belegart, "")
-                        command.Parameters.Add("@wNr", OleDbType.Integer).Value = Nr
+                        command.Parameters.Add("@wBelegart", OleDbType.VarChar).Value = If(_KeyBelegart, If(Belegart, ""))
+                        command.Parameters.Add("@wNr", OleDbType.Integer).Value = If(_KeyBelegart Is Nothing, Nr, _KeyNr)
                         Try
                             conn.Open()
                             ' ExecuteScalar gives no row count, so True is returned even when no
@@ -277,6 +296,8 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                             command.ExecuteScalar()
                             conn.Close()
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             If conn.State Then conn.Close()
                             msgError(ex, "")
@@ -303,13 +324,15 @@ Public MustInherit Class Tab_MobilBelegSum_Base
                     Using command As MySqlCommand = New MySqlCommand(SQL, conn)
                         command.Parameters.AddWithValue("@Belegart", c_left(Belegart, 50))
                         command.Parameters.AddWithValue("@Nr", Nr)
-                        command.Parameters.AddWithValue("@wBelegart", If(Belegart, ""))
-                        command.Parameters.AddWithValue("@wNr", Nr)
+                        command.Parameters.AddWithValue("@wBelegart", If(_KeyBelegart, If(Belegart, "")))
+                        command.Parameters.AddWithValue("@wNr", If(_KeyBelegart Is Nothing, Nr, _KeyNr))
                         Try
                             conn.Open()
                             command.ExecuteScalar()
                             conn.Close()
                             bRet = True
+                            _KeyBelegart = c_left(Belegart, 50)
+                            _KeyNr = Nr
                         Catch ex As Exception
                             If conn.State Then conn.Close()
                             msgError(ex, "")

@@ -3,6 +3,8 @@ Public MustInherit Class Tab_RabattKdnU_Base
 	Public Property DBGrp As String = "MATERIAL"
 	Public Property TableName As String = "RabattKdnU"
 	Public Property NoMatch As Boolean = False
+	' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+	Private bExactKey As Boolean = False
 	' Fields -----------------------------------------------
 	Public Property RabattHptGrp As String = ""
 	Public Property LfKennz As String = ""
@@ -22,7 +24,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 			LfKennz = _LfKennz
 			RG = _RG
 			strFilter = "RabattHptGrp = '" & SqlText(RabattHptGrp) & "' and LfKennz = '" & SqlText(LfKennz) & "' and RG = '" & SqlText(RG) & "'"
+			bExactKey = True
 			ReadByFilter(strFilter, "")
+			bExactKey = False
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -36,7 +40,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 			LfKennz = _LfKennz
 			RG = _RG
 			strFilter = "RabattHptGrp = '" & SqlText(RabattHptGrp) & "' and LfKennz = '" & SqlText(LfKennz) & "' and RG = '" & SqlText(RG) & "'"
+			bExactKey = True
 			ReadByFilter(strFilter, "")
+			bExactKey = False
 		Catch ex As Exception
 			msgError(ex, "")
 		End Try
@@ -71,7 +77,7 @@ Public MustInherit Class Tab_RabattKdnU_Base
 				If IsNothing(conn) = False Then
 					Dim sSQL As String = "SELECT * FROM " & TableName
 					If Len(sFilter) Then
-						sFilter = Replace(sFilter, "*", "%")
+						If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
 						sSQL &= " WHERE " & sFilter
 					End If
 					If Len(sOrderBy) Then
@@ -111,7 +117,7 @@ Public MustInherit Class Tab_RabattKdnU_Base
 				If IsNothing(conn) = False Then
 					Dim sSQL As String = "SELECT * FROM " & TableName
 					If Len(sFilter) Then
-						sFilter = Replace(sFilter, "*", "%")
+						If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
 						sSQL &= " WHERE " & sFilter
 					End If
 					If Len(sOrderBy) Then
@@ -245,9 +251,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 						 " WHERE RabattHptGrp = ? and LfKennz = ? and RG = ?"
 					Using cmd As New OleDb.OleDbCommand(sSQL, conn)
 						cmd.Parameters.Add("@KdnRabatt", OleDb.OleDbType.Double).Value = KdnRabatt
-						cmd.Parameters.Add("@RabattHptGrp", OleDb.OleDbType.VarChar).Value = If(RabattHptGrp, "")
-						cmd.Parameters.Add("@LfKennz", OleDb.OleDbType.VarChar).Value = If(LfKennz, "")
-						cmd.Parameters.Add("@RG", OleDb.OleDbType.VarChar).Value = If(RG, "")
+						cmd.Parameters.Add("@RabattHptGrp", OleDb.OleDbType.VarChar).Value = c_left(RabattHptGrp, 40)
+						cmd.Parameters.Add("@LfKennz", OleDb.OleDbType.VarChar).Value = c_left(LfKennz, 4)
+						cmd.Parameters.Add("@RG", OleDb.OleDbType.VarChar).Value = c_left(RG, 6)
 						Try
 							conn.Open()
 							cmd.ExecuteScalar()
@@ -276,9 +282,9 @@ Public MustInherit Class Tab_RabattKdnU_Base
 						 " WHERE RabattHptGrp = @RabattHptGrp and LfKennz = @LfKennz and RG = @RG"
 					Using cmd As New MySql.Data.MySqlClient.MySqlCommand(sSQL, conn)
 						cmd.Parameters.AddWithValue("@KdnRabatt", KdnRabatt)
-						cmd.Parameters.AddWithValue("@RabattHptGrp", If(RabattHptGrp, ""))
-						cmd.Parameters.AddWithValue("@LfKennz", If(LfKennz, ""))
-						cmd.Parameters.AddWithValue("@RG", If(RG, ""))
+						cmd.Parameters.AddWithValue("@RabattHptGrp", c_left(RabattHptGrp, 40))
+						cmd.Parameters.AddWithValue("@LfKennz", c_left(LfKennz, 4))
+						cmd.Parameters.AddWithValue("@RG", c_left(RG, 6))
 						Try
 							conn.Open()
 							cmd.ExecuteScalar()

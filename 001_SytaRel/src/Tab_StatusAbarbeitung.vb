@@ -28,13 +28,13 @@ Public Class Tab_StatusAbarbeitung
 
     Public Function getStatusByMaster(ByVal sMasterstatus As String) As String
         Dim sFilter As String
-        Dim sORG As String = "Function Tab_StatusAbarbeitung.Read " & sMasterstatus
+        Dim sFunc As String = "Function Tab_StatusAbarbeitung.Read " & sMasterstatus
         Dim sRet As String = ""
 
         Try
             ' Single quotes are doubled so the value stays one SQL string literal, e.g. O'Neil
             ' becomes 'O''Neil'.
-            sFilter = "Masterstatus = '" & Replace(sMasterstatus, "'", "''") & "'"
+            sFilter = "Masterstatus = '" & Replace(If(dbProjekt.IsMySQL, Replace(sMasterstatus, "\", "\\"), sMasterstatus), "'", "''") & "'"
             ReadByFilter(sFilter, "")
 
             ' Returns "" when no row matches or the read throws; errors go to msgError and are not
@@ -58,7 +58,7 @@ Public Class Tab_StatusAbarbeitung
 
             ' Option Compare Text makes this match ignore case. "05 Berechnet", any other value
             ' and a failed load all give False.
-            Select Case oStatAbart.Status
+            Select Case oStatAbart.Masterstatus
                 Case MASTER_STATUS_ANGELEGT, MASTER_STATUS_BEAUFTRAGT, MASTER_STATUS_NICHT_ABGESCHLOSSEN, MASTER_STATUS_ABGESCHOSSEN
                     bResult = True
                 Case Else

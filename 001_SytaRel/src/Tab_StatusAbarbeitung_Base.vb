@@ -18,6 +18,8 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
     ''' ReadByFilter return its negation.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
 
     Public Property Status As String = ""
     Public Property Beschreibung As String = ""
@@ -26,8 +28,8 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
     Public Property IconIsFile As Boolean = False
     Public Property IconName As String = ""
     ''' <summary>
-    ''' Typed as Object: reads fill it from col_Str, while the Access writes send it as
-    ''' LongVarBinary.
+    ''' Typed as Object: reads fill it from col_Str, while the Access writes send a string as
+    ''' LongVarChar and any other value as LongVarBinary.
     ''' </summary>
     Public Property IconFileBase64 As Object
     Public Property MasterStatus As String = ""
@@ -47,8 +49,10 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
             Me.Status = _Status
             ' Single quotes are doubled for the SQL literal, so a status A'B becomes Status =
             ' 'A''B'.
-            Dim sFilter As String = "Status = '" & Replace(Me.Status, "'", "''") & "'"
+            Dim sFilter As String = "Status = '" & Replace(If(dbProjekt.IsMySQL, Replace(Me.Status, "\", "\\"), Me.Status), "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -61,8 +65,10 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
             ' Status is set before reading. On no match it keeps the requested key, while the
             ' other properties keep their earlier values.
             Me.Status = _Status
-            Dim sFilter As String = "Status = '" & Replace(Me.Status, "'", "''") & "'"
+            Dim sFilter As String = "Status = '" & Replace(If(dbProjekt.IsMySQL, Replace(Me.Status, "\", "\\"), Me.Status), "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -105,8 +111,9 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                     ' adds WHERE.
                     If Len(sFilter) Then
                         ' Every * becomes %, so Status LIKE 'A*' runs as Status LIKE 'A%'. This
-                        ' applies to the whole text, including asterisks inside quoted values.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' applies to the whole text, including asterisks inside quoted values,
+                        ' but not to the key of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         strSQL &= " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -164,7 +171,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                     ' variant.
                     Dim strSQL As String = "SELECT * FROM " & Me.TableName
                     If Len(sFilter) Then
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         strSQL &= " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -242,7 +249,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                         com_db.Parameters.Add("@KzAuthMitarbeiter", OleDbType.Boolean).Value = Me.KzAuthMitarbeiter
                         com_db.Parameters.Add("@IconIsFile", OleDbType.Boolean).Value = Me.IconIsFile
                         com_db.Parameters.Add("@IconName", OleDbType.VarChar).Value = c_left(Me.IconName, 50)
-                        com_db.Parameters.Add("@IconFileBase64", OleDbType.LongVarBinary).Value = Me.IconFileBase64
+                        com_db.Parameters.Add("@IconFileBase64", If(TypeOf Me.IconFileBase64 Is String, OleDbType.LongVarChar, OleDbType.LongVarBinary)).Value = Me.IconFileBase64
                         com_db.Parameters.Add("@MasterStatus", OleDbType.VarChar).Value = c_left(Me.MasterStatus, 50)
 
                         Try
@@ -348,9 +355,9 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                         com_db.Parameters.Add("@KzAuthMitarbeiter", OleDbType.Boolean).Value = Me.KzAuthMitarbeiter
                         com_db.Parameters.Add("@IconIsFile", OleDbType.Boolean).Value = Me.IconIsFile
                         com_db.Parameters.Add("@IconName", OleDbType.VarChar).Value = c_left(Me.IconName, 50)
-                        com_db.Parameters.Add("@IconFileBase64", OleDbType.LongVarBinary).Value = Me.IconFileBase64
+                        com_db.Parameters.Add("@IconFileBase64", If(TypeOf Me.IconFileBase64 Is String, OleDbType.LongVarChar, OleDbType.LongVarBinary)).Value = Me.IconFileBase64
                         com_db.Parameters.Add("@MasterStatus", OleDbType.VarChar).Value = c_left(Me.MasterStatus, 50)
-                        com_db.Parameters.Add("@Status", OleDbType.VarChar).Value = Me.Status
+                        com_db.Parameters.Add("@Status", OleDbType.VarChar).Value = c_left(Me.Status, 50)
 
                         Try
                             con_db.Open()
@@ -390,7 +397,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
                         com_db.Parameters.AddWithValue("@IconName", c_left(Me.IconName, 50))
                         com_db.Parameters.AddWithValue("@IconFileBase64", Me.IconFileBase64)
                         com_db.Parameters.AddWithValue("@MasterStatus", c_left(Me.MasterStatus, 50))
-                        com_db.Parameters.AddWithValue("@Status", Me.Status)
+                        com_db.Parameters.AddWithValue("@Status", c_left(Me.Status, 50))
                         Try
                             con_db.Open()
                             com_db.ExecuteScalar()

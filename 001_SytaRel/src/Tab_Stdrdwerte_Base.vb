@@ -17,6 +17,8 @@ Public MustInherit Class Tab_Stdrdwerte_Base
     ''' variants change it.
     ''' </summary>
     Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Property feld As String = ""
     Property typ As String = ""
     Property Wert As String = ""
@@ -34,9 +36,11 @@ Public MustInherit Class Tab_Stdrdwerte_Base
             modDB.DB_Check_Init(DBGrp)
             feld = _feld
             ' Doubling quotes keeps the key one SQL literal: it's becomes feld = 'it''s'.
-            Dim sFilter As String = "feld = '" & Replace(feld, "'", "''") & "'"
+            Dim sFilter As String = "feld = '" & Replace(If(dbDaten.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
 
+            bExactKey = True
             Me.ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -49,9 +53,11 @@ Public MustInherit Class Tab_Stdrdwerte_Base
         Dim sFunc As String = "Function Tab_Stdrdwerte_Base.Read "
         Try
             feld = _feld
-            Dim sFilter As String = "feld = '" & Replace(feld, "'", "''") & "'"
+            Dim sFilter As String = "feld = '" & Replace(If(dbDaten.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
 
+            bExactKey = True
             Me.ReadByFilter(sFilter)
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -88,8 +94,9 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     ' and an empty one reads the whole table.
                     If Len(sFilter) Then
                         ' Every '*' becomes '%', so feld LIKE 'A*' runs as feld LIKE 'A%'. An
-                        ' asterisk inside a value is turned into a wildcard too.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' asterisk inside a value is turned into a wildcard too, but not in the
+                        ' key of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         statement = statement & " WHERE " & sFilter
 
                     End If
@@ -133,7 +140,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     If Len(sFilter) Then
                         ' Same '*' to '%' mapping as the Access path, so one filter string works
                         ' on both backends.
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         statement = statement & " WHERE " & sFilter
 
                     End If
@@ -292,9 +299,9 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     Using command As New OleDbCommand(statement, conn)
                         command.Parameters.Add("@typ", OleDbType.VarChar).Value = c_left(typ, 50)
                         command.Parameters.Add("@Wert", OleDbType.VarChar).Value = c_left(Wert, 250)
-                        ' feld is sent as is, without the 50-character cut Insert applies. Nothing
-                        ' becomes an empty key.
-                        command.Parameters.Add("@feld", OleDbType.VarChar).Value = If(feld, "")
+                        ' feld gets the 50-character cut Insert applies. Nothing becomes an empty
+                        ' key.
+                        command.Parameters.Add("@feld", OleDbType.VarChar).Value = c_left(feld, 50)
                         Try
                             conn.Open()
                             command.ExecuteScalar()
@@ -328,7 +335,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
                     Using command As New MySqlCommand(statement, conn)
                         command.Parameters.AddWithValue("@typ", c_left(typ, 50))
                         command.Parameters.AddWithValue("@Wert", c_left(Wert, 250))
-                        command.Parameters.AddWithValue("@feld", If(feld, ""))
+                        command.Parameters.AddWithValue("@feld", c_left(feld, 50))
                         Try
                             conn.Open()
                             command.ExecuteScalar()

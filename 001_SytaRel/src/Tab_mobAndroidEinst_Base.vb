@@ -17,6 +17,8 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
     ''' arrives, so a failed connection or query reads as no match.
     ''' </summary>
     Public Property NoMatch As Boolean = False
+    ' True while Read or New looks up its exact key, so a * in the key is not turned into %.
+    Private bExactKey As Boolean = False
     Public Property Name As String = ""
     Public Property Wert As String = ""
     Public Property DateiType As String = ""
@@ -39,10 +41,12 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
             Name = _Name
             ' Doubling single quotes keeps the name inside the SQL literal; for example, it's
             ' becomes 'it''s'.
-            Dim sFilter As String = "Name = '" & Replace(Name, "'", "''") & "'"
+            Dim sFilter As String = "Name = '" & Replace(If(dbProjekt.IsMySQL, Replace(Name, "\", "\\"), Name), "'", "''") & "'"
             ' If no row is found, Name keeps the value passed in and Wert and DateiType stay
             ' empty.
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
 
         Catch ex As Exception
             msgError(ex, "")
@@ -54,8 +58,10 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
         Dim Met As String = "Function Tab_mobAndroidEinst_Base.Read "
         Try
             Name = _Name
-            Dim sFilter As String = "Name = '" & Replace(Name, "'", "''") & "'"
+            Dim sFilter As String = "Name = '" & Replace(If(dbProjekt.IsMySQL, Replace(Name, "\", "\\"), Name), "'", "''") & "'"
+            bExactKey = True
             ReadByFilter(sFilter, "")
+            bExactKey = False
         Catch ex As Exception
             msgError(ex, "")
         End Try
@@ -92,8 +98,9 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
                     Dim sSQL As String = "SELECT * FROM " & Me.TableName
                     If Len(sFilter) Then
                         ' Callers may use * as the wildcard; it becomes %. This replaces every
-                        ' asterisk in the filter, including ones inside quoted values.
-                        sFilter = Replace(sFilter, "*", "%")
+                        ' asterisk in the filter, including ones inside quoted values, but not
+                        ' in the key of Read and New.
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -140,7 +147,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
                     If Len(sFilter) Then
                         ' Same asterisk to percent replacement as on Access, applied to every * in
                         ' the text.
-                        sFilter = Replace(sFilter, "*", "%")
+                        If Not bExactKey Then sFilter = Replace(sFilter, "*", "%")
                         sSQL = sSQL & " WHERE " & sFilter
                     End If
                     If Len(sOrderBy) Then
@@ -306,7 +313,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
                         cmd.Parameters.Add("@DateiType", OleDbType.VarChar).Value = c_left(Me.DateiType, 10)
                         ' A Nothing Name is sent as an empty string, so it matches rows whose Name
                         ' is empty instead of binding a null.
-                        cmd.Parameters.Add("@Name", OleDbType.VarChar).Value = If(Me.Name, "")
+                        cmd.Parameters.Add("@Name", OleDbType.VarChar).Value = c_left(If(Me.Name, ""), 50)
                         Try
                             conn.Open()
                             cmd.ExecuteScalar()
@@ -338,7 +345,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
 
                         cmd.Parameters.AddWithValue("@Wert", Me.Wert)
                         cmd.Parameters.AddWithValue("@DateiType", c_left(Me.DateiType, 10))
-                        cmd.Parameters.AddWithValue("@Name", If(Me.Name, ""))
+                        cmd.Parameters.AddWithValue("@Name", c_left(If(Me.Name, ""), 50))
 
                         Try
                             conn.Open()

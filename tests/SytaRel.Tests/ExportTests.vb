@@ -35,6 +35,9 @@ Public Class ExportTests
     Public Sub Auftrag_GehtMitPositionenAnDenServer()
         Assert.True(Einlesen())
         Auftrag(7101, 7101)
+        ' a detail status counts by its master status: '10 In Arbeit' belongs to '02 Beauftragt'
+        Sql("PROJEKT", "INSERT INTO StatusAbarbeitung(Status,MasterStatus) SELECT '10 In Arbeit','02 Beauftragt' FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM StatusAbarbeitung WHERE Status='10 In Arbeit')")
+        Sql("AUFTRAG", "UPDATE Auftrag SET StatusAbarbeitung='10 In Arbeit' WHERE Nr=7101")
         Dim id As Integer = Spool("Auftrag", "7101", 7)
         ExportDo(cEinst.dsEinfVar)
         Dim sFile As String = Stand("auftrag", "7", "A7101.json")
@@ -84,6 +87,21 @@ Public Class ExportTests
         ExportDo(cEinst.dsEinfVar)
         Assert.False(File.Exists(Stand("auftrag", "7", "A7301.json")))
         Assert.Equal(Nothing, New Tab_MobilSpool(id).Gesendet)
+    End Sub
+
+    <Fact>
+    Public Sub Arbeitszeitaenderung_BleibtZuSendenBisSieAnkommt()
+        Const sZuSenden As String = "SELECT ZuSenden FROM Arbeitsbericht_Changed WHERE GUID='a1b2c3d4-7601-4000-8000-000000007601'"
+        Assert.True(Einlesen())
+        Sql("ARBEIT", "INSERT INTO Arbeitsbericht_Changed(GUID,Deleted,Zeitpunkt,ZuSenden,MitarbeiterListe) VALUES('a1b2c3d4-7601-4000-8000-000000007601',1,NOW(),1,'7')")
+        cEinst.AndroidEinst_ZeitPlus = True
+        cEinst.Ws_URL = "http://127.0.0.1:1/TransferService.svc" ' nothing listens there
+        ExportDo(cEinst.dsEinfVar)
+        Assert.True(CBool(Sql("ARBEIT", sZuSenden)))
+        Assert.True(Einlesen())
+        cEinst.AndroidEinst_ZeitPlus = True
+        ExportDo(cEinst.dsEinfVar)
+        Assert.False(CBool(Sql("ARBEIT", sZuSenden)))
     End Sub
 
     <Fact>

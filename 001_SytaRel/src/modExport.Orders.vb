@@ -15,11 +15,11 @@ Partial Module modExport
     ''' as a success flag.
     ''' </summary>
     Public Function Exp() As Boolean
-        Dim ut13 As String = "Function Export.Exp "
+        Dim sFunc As String = "Function Export.Exp "
         Dim retVal As Boolean = False
         Try
             ' The flag makes a second call during a running pass do nothing. It is cleared at the
-            ' end of the pass only if no exception escaped the loop and the work-time export.
+            ' end of the pass, or in the Catch block when an exception escapes the pass.
             If cEinst.StatusExportGestartet = False Then
                 cEinst.StatusExportGestartet = True
                 ' Picks only unsent Android entries with no recorded send error. An entry whose
@@ -29,6 +29,7 @@ Partial Module modExport
                 Dim sl As New Tab_MobilSpoolList(filter, "Erstellt")
                 Dim ok As Boolean = False
                 For Each item As Tab_MobilSpool In sl.Items
+                    ok = False
                     ' The log context is set per entry so that error messages written during its
                     ' handling name the document type, number and employee.
                     cEinst.logAktion = "Export"
@@ -94,6 +95,7 @@ Partial Module modExport
                 cEinst.StatusExportGestartet = False
             End If
         Catch ex As Exception
+            cEinst.StatusExportGestartet = False
             msgError(ex, "")
         End Try
         ' The log context is cleared even after an exception, so later log writes are not tagged
@@ -109,7 +111,7 @@ Partial Module modExport
     ''' each one on its own, and a failing change does not stop the rest.
     ''' </summary>
     Public Function Exp_Arbeitszeit() As Boolean
-        Dim utz As String = "Function Export.Exp_Arbeitszeit "
+        Dim sFunc As String = "Function Export.Exp_Arbeitszeit "
         Dim retVal As Boolean = False
         Try
             If cEinst.AndroidEinst_ZeitPlus = True Then
@@ -131,7 +133,7 @@ Partial Module modExport
     ''' Sends one work-time change to every employee in its list, then marks the change as sent.
     ''' </summary>
     Private Function Exp_ArbeitszeitU(ByVal change As Tab_Arbeitsbericht_Changed) As Boolean
-        Dim utz As String = "Function Export.Exp_ArbeitszeitU "
+        Dim sFunc As String = "Function Export.Exp_ArbeitszeitU "
         Dim retVal As Boolean = False
         Try
             Dim ds As New DataSet("Arbeitszeit")
@@ -141,6 +143,7 @@ Partial Module modExport
                 ' The list is semicolon-separated, for example "12;0;7". The same JSON is sent to
                 ' employees 12 and 7, and entries that convert to 0 are skipped.
                 Dim mitarbListe() As String = Split(change.MitarbeiterListe, ";")
+                Dim allSent As Boolean = True
                 For Each mit In mitarbListe
                     Dim mitNr As Integer = c_int(mit)
                     If mitNr <> 0 Then
@@ -152,15 +155,18 @@ Partial Module modExport
                         File.WriteAllText(ws.TempFile, json)
 
                         retVal = ws.putArbeitszeit(GUID, mitNr, json)
+                        If ws.OK = False Then allSent = False
                         cWSLog.WriteLog("Export", "Arbeitszeit", GUID, CInt(mit),
                                     "", ws.TempFile, 0, ws.LastErr, "")
                     End If
                 Next
-                ' This runs only when the dataset was built. If building threw, the change keeps
-                ' ZuSenden and is picked up again next time.
-                change.ZuSenden = False
-                change.SendeDat = Now
-                change.Update()
+                ' This runs only when the dataset was built and every send succeeded. Otherwise
+                ' the change keeps ZuSenden and is picked up again next time.
+                If allSent = True Then
+                    change.ZuSenden = False
+                    change.SendeDat = Now
+                    change.Update()
+                End If
 
             End If
             retVal = True
@@ -175,7 +181,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_ArbeitszeitU_addDT(ds As DataSet,
                        ByVal change As Tab_Arbeitsbericht_Changed) As Boolean
-        Dim utz As String = "Function Export.Exp_ArbeitszeitU "
+        Dim sFunc As String = "Function Export.Exp_ArbeitszeitU "
         Dim retVal As Boolean = False
         Try
             Dim zb As New Tab_Arbeitsbericht(change.GUID)
@@ -225,7 +231,7 @@ Partial Module modExport
     ''' returns False with no Sendefehler, so the queue entry is retried.
     ''' </summary>
     Public Function Exp_Auftrag(ByVal spool As Tab_MobilSpool) As Boolean
-        Dim utz As String = "Function Export.Exp_Auftrag " & spool.BelegNr
+        Dim sFunc As String = "Function Export.Exp_Auftrag " & spool.BelegNr
         Dim retVal As Boolean = False
         Try
             Dim ws As New WsAndroid
@@ -313,7 +319,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_AuftragU(jObj As JObject, ByRef auftrag As Tab_Auftrag,
                             kdn As Tab_Kdn, kdnObj As Tab_KdnObj) As Boolean
-        Dim utz As String = "Function Export.Exp_AuftragU "
+        Dim sFunc As String = "Function Export.Exp_AuftragU "
         Dim retVal As Boolean = False
         Try
 
@@ -408,7 +414,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_AuftragU_Titel(ByRef jObj As JObject,
                                    ByRef auftrag As Tab_Auftrag) As Boolean
-        Dim utz As String = "Function Export.Exp_AuftragU_Titel "
+        Dim sFunc As String = "Function Export.Exp_AuftragU_Titel "
         Dim retVal As Boolean = False
         Dim itemChanged As Boolean = False
         Try
@@ -467,7 +473,7 @@ Partial Module modExport
     ''' </summary>
     Public Function Exp_AuftragU_Pos(ByRef jObj As JObject,
                                    ByRef auftrag As Tab_Auftrag) As Boolean
-        Dim utz As String = "Function Export.Exp_AuftragU_Pos "
+        Dim sFunc As String = "Function Export.Exp_AuftragU_Pos "
         Dim retVal As Boolean = False
         Try
             Dim filter As String = "Nr = " & auftrag.Nr

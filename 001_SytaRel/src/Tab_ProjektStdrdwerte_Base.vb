@@ -63,7 +63,8 @@ Public MustInherit Class Tab_ProjektStdrdwerteList_Base
         strSQL = strSQL & " ORDER BY " & sOrderBy
       End If
 
-      Fill_MySQL_U(strSQL)
+      bResult = Fill_MySQL_U(strSQL)
+      OK = bResult
 
     Catch ex As Exception
       msgError(ex)
@@ -115,7 +116,8 @@ Public MustInherit Class Tab_ProjektStdrdwerteList_Base
         strSQL = strSQL & " ORDER BY " & sOrderBy
       End If
 
-      Fill_Access_U(strSQL)
+      bResult = Fill_Access_U(strSQL)
+      OK = bResult
 
     Catch ex As Exception
       msgError(ex)
@@ -459,7 +461,7 @@ Public MustInherit Class Tab_ProjektStdrdwerte_Base
           Using sqlCmd As New OleDbCommand(sSql, dbConn)
             sqlCmd.Parameters.Add("@typ", OleDbType.VarChar).Value = c_left(typ, 50)
             sqlCmd.Parameters.Add("@wert", OleDbType.VarChar).Value = c_left(wert, 50)
-            sqlCmd.Parameters.Add("@feld", OleDbType.VarChar).Value = feld
+            sqlCmd.Parameters.Add("@feld", OleDbType.VarChar).Value = c_left(feld, 50)
             Try
               dbConn.Open()
               sqlCmd.ExecuteScalar()
@@ -492,7 +494,7 @@ Public MustInherit Class Tab_ProjektStdrdwerte_Base
           Using sqlCmd As New MySqlCommand(sSql, dbConn)
             sqlCmd.Parameters.AddWithValue("@typ", c_left(typ, 50))
             sqlCmd.Parameters.AddWithValue("@wert", c_left(wert, 50))
-            sqlCmd.Parameters.AddWithValue("@feld", feld)
+            sqlCmd.Parameters.AddWithValue("@feld", c_left(feld, 50))
             Try
               dbConn.Open()
               sqlCmd.ExecuteScalar()
