@@ -113,8 +113,6 @@ Public Class Mob_Anlagen
         Return FillOK
     End Function
     Public Function GetJObj() As JObject
-        Dim prevFillOK As Boolean = FillOK
-        FillOK = False
         Dim jObj As New JObject
         Try
             ' JObject.Add throws on a duplicate key, so each key may appear only once; on an
@@ -132,7 +130,6 @@ Public Class Mob_Anlagen
         Catch ex As Exception
             msgError(ex, "")
         End Try
-        FillOK = prevFillOK
         GetJObj = jObj
     End Function
 
