@@ -109,7 +109,7 @@ Public Class Tab_Auftrag
         Try
             Dim tabAuftrag As New Tab_Auftrag(sBelegart)
             ' Doubled single quotes keep the category inside the SQL literal.
-            Dim Filter As String = "Kategorie = '" & Replace(If(tabAuftrag.dbBeleg?.IsMySQL, Replace(sKategorie, "\", "\\"), sKategorie), "'", "''") & "'"
+            Dim Filter As String = "Kategorie = '" & SQL_Literal(sKategorie, tabAuftrag.dbBeleg) & "'"
             tabAuftrag.ReadByFilter(Filter, "")
             Nr = tabAuftrag.Nr
 

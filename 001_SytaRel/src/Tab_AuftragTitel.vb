@@ -12,7 +12,7 @@ Public Class Tab_AuftragTitel
         Dim retval As Integer = 0
         Try
             Dim _Typ As New Tab_AuftragTitel(sBelegart)
-            _Typ.ReadByFilter("TitelBez = '" & Replace(If(_Typ.dbBeleg?.IsMySQL, Replace(sTitelBez, "\", "\\"), sTitelBez), "'", "''") & "' and Nr = " & iBelegNr, "")
+            _Typ.ReadByFilter("TitelBez = '" & SQL_Literal(sTitelBez, _Typ.dbBeleg) & "' and Nr = " & iBelegNr, "")
             retval = _Typ.TiteliD
         Catch ex As Exception
             msgError(ex, "")
@@ -153,7 +153,7 @@ Public Class Tab_AuftragTitel
         Dim retval As Integer = 0
         Try
             Dim PosGUID = New Tab_AuftragTitel(Belegart)
-            PosGUID.ReadByFilter("Nr = " & BelegNr & " and TitelGUID = '" & Replace(If(PosGUID.dbBeleg?.IsMySQL, Replace(titelGUID, "\", "\\"), titelGUID), "'", "''") & "'", "")
+            PosGUID.ReadByFilter("Nr = " & BelegNr & " and TitelGUID = '" & SQL_Literal(titelGUID, PosGUID.dbBeleg) & "'", "")
             If PosGUID.NoMatch = True Then
                 retval = 0
             Else
@@ -170,7 +170,7 @@ Public Class Tab_AuftragTitel
         Try
             Dim TitelTyp As New Tab_AuftragTitel(sBelegart)
             If c_len(sTitelGUID) > 0 Then
-                TitelTyp.ReadByFilter("Nr = " & iBelegNr & " and TitelGUID = '" & Replace(If(TitelTyp.dbBeleg?.IsMySQL, Replace(sTitelGUID, "\", "\\"), sTitelGUID), "'", "''") & "'", "")
+                TitelTyp.ReadByFilter("Nr = " & iBelegNr & " and TitelGUID = '" & SQL_Literal(sTitelGUID, TitelTyp.dbBeleg) & "'", "")
             Else
                 If iTitelID > 0 Then
                     TitelTyp.ReadByFilter("Nr = " & iBelegNr & " and TitelID = " & iTitelID, "")

@@ -33,7 +33,7 @@ Public MustInherit Class Tab_BelegNr_Base
 
             feld = _feld
             ' Single quotes are doubled so the key stays inside the literal: A'B becomes 'A''B'.
-            Dim sFilter As String = "feld = '" & Replace(If(dbBlgEinst.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
+            Dim sFilter As String = "feld = '" & SQL_Literal(feld, dbBlgEinst) & "'"
             bExactKey = True
             ReadByFilter(sFilter, "")
             bExactKey = False
@@ -48,7 +48,7 @@ Public MustInherit Class Tab_BelegNr_Base
 
         Try
             feld = _feld
-            Dim sFilter As String = "feld = '" & Replace(If(dbBlgEinst.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
+            Dim sFilter As String = "feld = '" & SQL_Literal(feld, dbBlgEinst) & "'"
             bExactKey = True
             ReadByFilter(sFilter, "")
             bExactKey = False

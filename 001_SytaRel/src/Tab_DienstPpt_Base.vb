@@ -44,7 +44,7 @@ Public MustInherit Class Tab_DienstPpt_Base
 
             ' Single quotes are doubled so the key stays one SQL literal, e.g. it's becomes
             ' Feld = 'it''s'.
-            sFilter = "Feld = '" & Replace(If(dbDaten.IsMySQL, Replace(Feld, "\", "\\"), Feld), "'", "''") & "'"
+            sFilter = "Feld = '" & SQL_Literal(Feld, dbDaten) & "'"
             bExactKey = True
             ReadByFilter(sFilter)
             bExactKey = False
@@ -64,7 +64,7 @@ Public MustInherit Class Tab_DienstPpt_Base
         Try
             Feld = _Feld
 
-            sFilter = "Feld = '" & Replace(If(dbDaten.IsMySQL, Replace(Feld, "\", "\\"), Feld), "'", "''") & "'"
+            sFilter = "Feld = '" & SQL_Literal(Feld, dbDaten) & "'"
             bExactKey = True
             ReadByFilter(sFilter)
             bExactKey = False

@@ -36,7 +36,7 @@ Public MustInherit Class Tab_MobilBelegSum_Base
             Nr = _Nr
             ' Doubling single quotes keeps the value inside the literal: Belegart "A'B" with Nr 7
             ' gives Belegart = 'A''B' and Nr = 7.
-            Dim sFilter As String = "Belegart = '" & Replace(If(dbProjekt.IsMySQL, Replace(Belegart, "\", "\\"), Belegart), "'", "''") & "' and Nr = " & Nr
+            Dim sFilter As String = "Belegart = '" & SQL_Literal(Belegart, dbProjekt) & "' and Nr = " & Nr
             bExactKey = True
             ReadByFilter(sFilter, "")
             bExactKey = False
@@ -54,7 +54,7 @@ Public MustInherit Class Tab_MobilBelegSum_Base
         Try
             Belegart = _Belegart
             Nr = _Nr
-            Dim sFilter As String = "Belegart = '" & Replace(If(dbProjekt.IsMySQL, Replace(Belegart, "\", "\\"), Belegart), "'", "''") & "' and Nr = " & Nr
+            Dim sFilter As String = "Belegart = '" & SQL_Literal(Belegart, dbProjekt) & "' and Nr = " & Nr
             bExactKey = True
             ReadByFilter(sFilter, "")
             bExactKey = False

@@ -34,7 +34,7 @@ Public Class Tab_StatusAbarbeitung
         Try
             ' Single quotes are doubled so the value stays one SQL string literal, e.g. O'Neil
             ' becomes 'O''Neil'.
-            sFilter = "Masterstatus = '" & Replace(If(dbProjekt.IsMySQL, Replace(sMasterstatus, "\", "\\"), sMasterstatus), "'", "''") & "'"
+            sFilter = "Masterstatus = '" & SQL_Literal(sMasterstatus, dbProjekt) & "'"
             ReadByFilter(sFilter, "")
 
             ' Returns "" when no row matches or the read throws; errors go to msgError and are not

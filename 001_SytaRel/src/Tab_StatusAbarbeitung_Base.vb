@@ -49,7 +49,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
             Me.Status = _Status
             ' Single quotes are doubled for the SQL literal, so a status A'B becomes Status =
             ' 'A''B'.
-            Dim sFilter As String = "Status = '" & Replace(If(dbProjekt.IsMySQL, Replace(Me.Status, "\", "\\"), Me.Status), "'", "''") & "'"
+            Dim sFilter As String = "Status = '" & SQL_Literal(Me.Status, dbProjekt) & "'"
             bExactKey = True
             ReadByFilter(sFilter, "")
             bExactKey = False
@@ -65,7 +65,7 @@ Public MustInherit Class Tab_StatusAbarbeitung_Base
             ' Status is set before reading. On no match it keeps the requested key, while the
             ' other properties keep their earlier values.
             Me.Status = _Status
-            Dim sFilter As String = "Status = '" & Replace(If(dbProjekt.IsMySQL, Replace(Me.Status, "\", "\\"), Me.Status), "'", "''") & "'"
+            Dim sFilter As String = "Status = '" & SQL_Literal(Me.Status, dbProjekt) & "'"
             bExactKey = True
             ReadByFilter(sFilter, "")
             bExactKey = False

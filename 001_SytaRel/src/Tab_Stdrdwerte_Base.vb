@@ -36,7 +36,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
             modDB.DB_Check_Init(DBGrp)
             feld = _feld
             ' Doubling quotes keeps the key one SQL literal: it's becomes feld = 'it''s'.
-            Dim sFilter As String = "feld = '" & Replace(If(dbDaten.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
+            Dim sFilter As String = "feld = '" & SQL_Literal(feld, dbDaten) & "'"
 
             bExactKey = True
             Me.ReadByFilter(sFilter)
@@ -53,7 +53,7 @@ Public MustInherit Class Tab_Stdrdwerte_Base
         Dim sFunc As String = "Function Tab_Stdrdwerte_Base.Read "
         Try
             feld = _feld
-            Dim sFilter As String = "feld = '" & Replace(If(dbDaten.IsMySQL, Replace(feld, "\", "\\"), feld), "'", "''") & "'"
+            Dim sFilter As String = "feld = '" & SQL_Literal(feld, dbDaten) & "'"
 
             bExactKey = True
             Me.ReadByFilter(sFilter)

@@ -41,7 +41,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
             Name = _Name
             ' Doubling single quotes keeps the name inside the SQL literal; for example, it's
             ' becomes 'it''s'.
-            Dim sFilter As String = "Name = '" & Replace(If(dbProjekt.IsMySQL, Replace(Name, "\", "\\"), Name), "'", "''") & "'"
+            Dim sFilter As String = "Name = '" & SQL_Literal(Name, dbProjekt) & "'"
             ' If no row is found, Name keeps the value passed in and Wert and DateiType stay
             ' empty.
             bExactKey = True
@@ -58,7 +58,7 @@ Public MustInherit Class Tab_mobAndroidEinst_Base
         Dim Met As String = "Function Tab_mobAndroidEinst_Base.Read "
         Try
             Name = _Name
-            Dim sFilter As String = "Name = '" & Replace(If(dbProjekt.IsMySQL, Replace(Name, "\", "\\"), Name), "'", "''") & "'"
+            Dim sFilter As String = "Name = '" & SQL_Literal(Name, dbProjekt) & "'"
             bExactKey = True
             ReadByFilter(sFilter, "")
             bExactKey = False

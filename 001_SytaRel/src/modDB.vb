@@ -100,6 +100,15 @@ Module modDB
         Return sql
     End Function
 
+    ''' <summary>
+    ''' Escapes a value for a quoted SQL literal: quotes are doubled, and on a MySQL connection
+    ''' backslashes too, as MySQL reads them as escape characters.
+    ''' </summary>
+    Public Function SQL_Literal(s As String, oDB As DB) As String
+        If oDB IsNot Nothing AndAlso oDB.IsMySQL Then s = Replace(s, "\", "\\")
+        Return Replace(s, "'", "''")
+    End Function
+
     Public Function SQL_GetDelStr(sTableName As String, sFilter As String) As String
         Return sql_addFilter("DELETE FROM " & sTableName, sFilter)
     End Function
