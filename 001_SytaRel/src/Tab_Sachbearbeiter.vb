@@ -13,8 +13,9 @@ Public Class Tab_Sachbearbeiter
     Dim Fkt As String = "Function Tab_Sachbearbeiter.GetTel " & sName
     Dim sTel As String = ""
     Try
-      Dim sFilter As String = "Name = '" & sName & "'"
+      Dim sFilter As String = "Name = '" & SQL_Literal(sName, dbBlgEinst) & "'"
       Dim rec As New Tab_Sachbearbeiter
+      rec.ReadByFilter(sFilter)
       sTel = rec.Tel
     Catch ex As Exception
       msgError(ex)
