@@ -53,6 +53,7 @@ Public Class SytaRel
         Catch ex As Exception
             cWSLog.WriteLog("Service Start", "", "", 0, "Function OnStart", "", 1, ex.Message, ex.StackTrace)
             WriteErrorLog(ex)
+            stoppedEvent.Set()
             Me.Stop()
         End Try
 
@@ -159,8 +160,9 @@ Public Class SytaRel
                             If Now > cEinst.GoogleCal_NaechsterStart Then
                                 cEinst.GoogleCal_SyncGestartet = True
                                 Dim iSyncTage As Integer
-                                ' CInt throws on an empty or non-numeric value, and the outer
-                                ' Catch then ends the loop.
+                                ' CInt throws on an empty or non-numeric value. The flag then
+                                ' stays set, so the worker that the Catch starts again waits the
+                                ' 30 minutes before the next pass.
                                 iSyncTage = CInt(Tab_Stdrdwerte.GetWert("Google_KalenderSyncTage"))
                                 Cmd14_GoogleCal.GoogleCal_Sync(iSyncTage, False)
                                 cEinst.GoogleCal_NaechsterStart = Now.AddSeconds(cEinst.GoogleCal_syncIntervall)
@@ -180,6 +182,10 @@ Public Class SytaRel
             stoppedEvent.Set()
         Catch ex As Exception
             WriteErrorLog(ex)
+            ' An error ends only this pass: after the pause the worker starts again, unless the
+            ' service is stopping.
+            Thread.Sleep(mInterval)
+            If stopping Then stoppedEvent.Set() Else ThreadPool.QueueUserWorkItem(AddressOf Me.ServiceWorkerThread)
         End Try
 
     End Sub

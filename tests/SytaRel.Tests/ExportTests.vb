@@ -37,7 +37,8 @@ Public Class ExportTests
         Auftrag(7101, 7101)
         ' a detail status counts by its master status: '10 In Arbeit' belongs to '02 Beauftragt'
         Sql("PROJEKT", "INSERT INTO StatusAbarbeitung(Status,MasterStatus) SELECT '10 In Arbeit','02 Beauftragt' FROM DUAL WHERE NOT EXISTS (SELECT 1 FROM StatusAbarbeitung WHERE Status='10 In Arbeit')")
-        Sql("AUFTRAG", "UPDATE Auftrag SET StatusAbarbeitung='10 In Arbeit' WHERE Nr=7101")
+        Sql("AUFTRAG", "UPDATE Auftrag SET StatusAbarbeitung='10 In Arbeit',Sachbearbeiter='Berger' WHERE Nr=7101")
+        Sql("BLGEINST", "INSERT INTO Sachbearbeiter(Name,Tel) VALUES('Berger','0711 4711')")
         Dim id As Integer = Spool("Auftrag", "7101", 7)
         ExportDo(cEinst.dsEinfVar)
         Dim sFile As String = Stand("auftrag", "7", "A7101.json")
@@ -46,6 +47,7 @@ Public Class ExportTests
         Assert.Equal("A7101", j("Auftrag")(0)("AuftragNr").ToString())
         Assert.Equal({"Brenner reinigen", "Dichtung"}, j("AuftragPos").Select(Function(p) p("Kurztext").ToString()).ToArray())
         Assert.Equal("Müller GmbH", j("Kdn")(0)("KdnName1").ToString())
+        Assert.Equal("0711 4711", j("Auftrag")(0)("SachbearbeiterTel").ToString())
         Dim s As New Tab_MobilSpool(id)
         Assert.NotEqual(Nothing, s.Gesendet)
         Assert.Equal("", s.Sendefehler)
@@ -102,6 +104,47 @@ Public Class ExportTests
         cEinst.AndroidEinst_ZeitPlus = True
         ExportDo(cEinst.dsEinfVar)
         Assert.False(CBool(Sql("ARBEIT", sZuSenden)))
+    End Sub
+
+    ' The service as the service manager drives it.
+    Private Class Dienst
+        Inherits Global.SytaRel.SytaRel
+        Public Sub Starten()
+            OnStart({})
+        End Sub
+        Public Sub Beenden()
+            OnStop()
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub Dienst_ExportiertNachFehlerImDurchlaufWeiter_UndLaesstSichBeenden()
+        Assert.True(Einlesen())
+        Tab_Stdrdwerte.SetWert("GoogleCal_AutoSync", "-1")
+        Tab_Stdrdwerte.SetWert("Google_KalenderSyncTage", "30 Tage")
+        Dim d As New Dienst
+        Try
+            d.Starten()
+            ' the pass ends in CInt of the sync days, with the sync flag set
+            For i = 1 To 150
+                If cEinst.GoogleCal_SyncGestartet Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.True(cEinst.GoogleCal_SyncGestartet)
+            Auftrag(7501, 7501)
+            Dim id As Integer = Spool("Auftrag", "7501", 7)
+            d.mLastStart = Now.AddHours(-1) ' the flag has been set for more than 30 minutes
+            For i = 1 To 150
+                If New Tab_MobilSpool(id).Gesendet <> Nothing Then Exit For
+                Threading.Thread.Sleep(100)
+            Next
+            Assert.NotEqual(Nothing, New Tab_MobilSpool(id).Gesendet)
+            Assert.True(Threading.Tasks.Task.Run(AddressOf d.Beenden).Wait(10000))
+        Finally
+            Tab_Stdrdwerte.SetWert("GoogleCal_AutoSync", "0")
+            Tab_Stdrdwerte.SetWert("Google_KalenderSyncTage", "30")
+            cEinst.GoogleCal_SyncGestartet = False
+        End Try
     End Sub
 
     <Fact>
