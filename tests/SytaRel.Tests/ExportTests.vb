@@ -126,19 +126,11 @@ Public Class ExportTests
         Try
             d.Starten()
             ' the pass ends in CInt of the sync days, with the sync flag set
-            For i = 1 To 150
-                If cEinst.GoogleCal_SyncGestartet Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
-            Assert.True(cEinst.GoogleCal_SyncGestartet)
+            WaitFor(Function() cEinst.GoogleCal_SyncGestartet)
             Auftrag(7501, 7501)
             Dim id As Integer = Spool("Auftrag", "7501", 7)
             d.mLastStart = Now.AddHours(-1) ' the flag has been set for more than 30 minutes
-            For i = 1 To 150
-                If New Tab_MobilSpool(id).Gesendet <> Nothing Then Exit For
-                Threading.Thread.Sleep(100)
-            Next
-            Assert.NotEqual(Nothing, New Tab_MobilSpool(id).Gesendet)
+            WaitFor(Function() New Tab_MobilSpool(id).Gesendet <> Nothing)
             Assert.True(Threading.Tasks.Task.Run(AddressOf d.Beenden).Wait(10000))
         Finally
             Tab_Stdrdwerte.SetWert("GoogleCal_AutoSync", "0")

@@ -24,4 +24,15 @@ Public Module TestErp
         Return cEinst.Read_All()
     End Function
 
+    ''' <summary>
+    ''' Waits up to 15 s for a condition that another thread or process brings about.
+    ''' </summary>
+    Public Sub WaitFor(bed As Func(Of Boolean))
+        For i = 1 To 150
+            If bed() Then Return
+            Threading.Thread.Sleep(100)
+        Next
+        Assert.True(bed())
+    End Sub
+
 End Module

@@ -32,14 +32,6 @@ Public Class WindowsTests
         Assert.True(Setup.cEinst.bSuccess, Setup.cEinst.ErrorText)
     End Sub
 
-    Private Sub WaitFor(bed As Func(Of Boolean))
-        For i = 1 To 150
-            If bed() Then Return
-            Threading.Thread.Sleep(100)
-        Next
-        Assert.True(bed())
-    End Sub
-
     Private Function Handler(f As Monitor, sName As String) As Object
         Return GetType(Monitor).GetMethod(sName, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {f, EventArgs.Empty})
     End Function
