@@ -8,6 +8,9 @@ if mysqladmin ping --silent >/dev/null 2>&1; then
   # started by the package without case-insensitive names: restart it as below
   mysqladmin -uroot shutdown; sleep 2
 fi
+# none answers: end one left over and drop its pid file, else mysqld_safe takes any process that
+# now holds that pid and whose command names mariadbd (even its own grep) for a running server
+pkill -9 -x mysqld_safe; pkill -9 -x 'mariadbd|mysqld'; rm -f /run/mysqld/mysqld.pid
 D=/var/lib/mysql
 [ -d $D/mysql ] || mariadb-install-db --user=mysql --datadir=$D >>/tmp/mariadb.err 2>&1 || exit 1
 mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld
